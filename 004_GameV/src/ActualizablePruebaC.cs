@@ -1,0 +1,30 @@
+using EngineD;
+using EngineD.MotorD;
+using EngineD.MotorD.ActualizablesD;
+
+
+
+namespace GameV
+{
+    public class ActualizablePruebaC : ActualizableC
+    {
+
+        private float mVelocidad;
+
+        public ActualizablePruebaC(float Velocidad = 1, float k = 2)
+            : base()
+        {
+            mVelocidad = Velocidad;
+        }
+
+        public override void NuevoFotograma()
+        {
+            Sprite.X -= mVelocidad;
+
+            if (Sprite.X < 0)
+            {
+                Destruir();
+            }
+        }
+    }
+}

@@ -1,0 +1,35 @@
+using EngineD;
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+
+
+
+namespace GameV
+{
+    public class Bool_Niveles_C : ComportamientoC
+    {
+
+        public Bool_Niveles_C()
+            : base()
+        {
+            
+        }
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            Variables.Niveles_Activos = true;
+            Terminar();
+        }
+        public override void Terminado()
+        {
+            
+        }
+
+
+    }
+}

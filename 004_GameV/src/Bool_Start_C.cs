@@ -1,0 +1,35 @@
+using EngineD;
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+
+
+
+namespace GameV
+{
+    public class Bool_Start_C : ComportamientoC
+    {
+
+        public Bool_Start_C()
+            : base()
+        {
+            
+        }
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            Variables.Btn_en_Centro = true;
+            Terminar();
+        }
+        public override void Terminado()
+        {
+            
+        }
+
+
+    }
+}

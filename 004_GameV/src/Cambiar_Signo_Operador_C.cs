@@ -1,0 +1,66 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+using System;
+
+
+namespace GameV
+{
+	public class Cambiar_Signo_Operador_C : ComportamientoC
+	{
+        private Int32 Valor;
+
+        public Cambiar_Signo_Operador_C(int Valor_ = 1)
+			: base()
+		{
+			Valor = Valor_;
+        }
+        public override void Ejecutar()
+		{
+
+		}
+		
+		public override void Iniciado()
+        {
+            if (!Variables.Panel_Activo && !Variables.Exit_Activo)
+            {
+                EngineD.MotorD.Audio.ReproducirEfecto("push.wav");
+                Variables.Signo = Valor;
+                if (Valor == 1)
+                {
+                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = true;
+                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = false;
+                }
+                else if (Valor == 2)
+                {
+                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = true;
+                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = false;
+                }
+                else if (Valor == 3)
+                {
+                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = true;
+                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = false;
+                }
+                else if (Valor == 4)
+                {
+                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = false;
+                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = true;
+                }
+            }
+            Terminar();
+        }
+
+        public override void Terminado()
+		{
+		}
+	}
+}

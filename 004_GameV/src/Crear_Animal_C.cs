@@ -1,0 +1,40 @@
+using EngineD;
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+
+
+
+namespace GameV
+{
+    public class Crear_Animal_C : ComportamientoC
+    {
+        private int Numero;
+
+        public Crear_Animal_C(int Numero_):base()
+        {
+            Numero = Numero_;
+        }
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            if (!Variables.Panel_Activo && !Variables.Exit_Activo)
+            {
+                Funciones.Sonido_Push();
+                Animal_C E = new Animal_C(Numero);
+                Funciones.Bonus_Restar();
+            }
+            Terminar();
+        }
+        public override void Terminado()
+        {
+            
+        }
+
+
+    }
+}

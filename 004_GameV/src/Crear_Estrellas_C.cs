@@ -1,0 +1,47 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+	public class Crear_Estrellas_C : ComportamientoC
+	{
+        public int X;
+        public int Y;
+        public float Frecuencia;
+		
+		public float Contador;
+
+        public Crear_Estrellas_C(int X_ = 680, int Y_ = 315, float Frecuencia_ = 0.5f)
+			: base()
+		{
+            X = X_;
+            Y = Y_;
+            Frecuencia = Frecuencia_;
+		}
+
+		public override void Ejecutar()
+		{
+			Contador += EngineD.MotorD.Tiempo;
+			
+			if (Contador >= Frecuencia)
+			{
+				Estrella_Saltarina_C SK_1 = new Estrella_Saltarina_C(X, Y);
+                Estrella_Saltarina_C SK_2 = new Estrella_Saltarina_C(X, Y);
+                Estrella_Saltarina_C SK_3 = new Estrella_Saltarina_C(X, Y);
+                Estrella_Saltarina_C SK_4 = new Estrella_Saltarina_C(X, Y);
+				Contador = 0;
+            }
+		}
+		
+		public override void Iniciado()
+		{
+		}
+		
+		public override void Terminado()
+		{
+		}
+	}
+}

@@ -1,0 +1,9 @@
+using Motor2D;
+namespace GameV
+{
+	public enum EncapsuladoE
+	{
+		Encapsulado,
+		PruebaEncapsulado
+	}
+}

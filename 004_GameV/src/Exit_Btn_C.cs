@@ -1,0 +1,35 @@
+using EngineD;
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+
+
+
+namespace GameV
+{
+    public class Exit_Btn_C : ComportamientoC
+    {
+
+        public Exit_Btn_C()
+            : base()
+        {
+            
+        }
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            Funciones.Exit_Sacar();
+            Terminar();
+        }
+        public override void Terminado()
+        {
+            
+        }
+
+
+    }
+}

@@ -1,0 +1,32 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+    public class Logo_Inicial : ComportamientoC
+    {
+        public Logo_Inicial()
+            : base()
+        {
+
+        }
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            Logo_Inicial_C A = new Logo_Inicial_C();
+            Terminar();
+        }
+
+        public override void Terminado()
+        {
+        }
+    }
+}

@@ -1,0 +1,35 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+	public class MoverIzquierdaC : ComportamientoC
+	{
+        public MoverIzquierdaC(float nada)
+			: base()
+		{
+            
+		}
+
+		public override void Ejecutar()
+		{
+			Sprite.X -= 50 * Tiempo;
+			
+			if (Sprite.X <= 20)
+			{
+				Terminar();
+			}
+		}
+		
+		public override void Iniciado()
+		{
+		}
+		
+		public override void Terminado()
+		{
+		}
+	}
+}

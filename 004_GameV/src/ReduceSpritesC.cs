@@ -1,0 +1,37 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+    public class ReduceSpritesC : ComportamientoC
+    {
+        public ReduceSpritesC()
+            : base()
+        {
+
+        }
+
+        public override void Ejecutar()
+        {
+            foreach (ListaSpritesC Lista in Sprites.Values)
+            {
+                foreach (SpriteC Imagen_S in Lista)
+                {
+                    Imagen_S.Ancho -= 0.1f;
+                    Imagen_S.Alto -= 0.1f;
+                }
+            }
+        }
+
+        public override void Iniciado()
+        {
+        }
+
+        public override void Terminado()
+        {
+        }
+    }
+}

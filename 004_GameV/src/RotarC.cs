@@ -1,0 +1,50 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+    public class RotarC : ComportamientoC
+    {
+        private float mCuanto;
+        private float Actual;
+        public RotarC() : base()
+        {
+            mCuanto = 10;
+        }
+
+        public RotarC(float Cuanto) : base()
+        {
+            mCuanto = Cuanto;
+        }
+
+        public RotarC(float Cuanto, float Velocidad) : base()
+        {
+            mCuanto = Cuanto;
+        }
+
+
+        public override void Ejecutar()
+        {
+            if (Actual >= mCuanto)
+            {
+                Terminar();
+                return;
+            }
+
+            Sprite.Rotacion += 2 * Tiempo;
+            Actual += 2 * Tiempo;
+        }
+
+        public override void Iniciado()
+        {
+            Actual = 0;
+        }
+
+        public override void Terminado()
+        {
+        }
+    }
+}

@@ -1,0 +1,35 @@
+using EngineD;
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+
+
+
+namespace GameV
+{
+    public class Sonido_Push_C : ComportamientoC
+    {
+
+        public Sonido_Push_C()
+            : base()
+        {
+            
+        }
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            Funciones.Sonido_Push();
+            Terminar();
+        }
+        public override void Terminado()
+        {
+            
+        }
+
+
+    }
+}

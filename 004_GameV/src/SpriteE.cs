@@ -1,0 +1,10 @@
+using Motor2D;
+namespace GameV
+{
+	public enum SpriteE
+	{
+		Sprite,
+		Disparo,
+		Disparo2
+	}
+}

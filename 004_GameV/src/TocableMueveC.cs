@@ -1,0 +1,31 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+    public class TocableMueveC : ComportamientoC
+    {
+        public TocableMueveC()
+            : base()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+        }
+
+        public override void Ejecutar()
+        {
+            Sprite.XCentro = EngineD.MotorD.ToqueX;
+            Sprite.YCentro = EngineD.MotorD.ToqueY;
+        }
+
+        public override void Terminado()
+        {
+        }
+    }
+}

@@ -1,0 +1,48 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+	public class Tutorial_Next : ComportamientoC
+	{
+        private static SpriteC Sprite;
+
+        public Tutorial_Next()
+            : base()
+        {
+
+        }
+
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            if (!Tutorial_Variables.Pagina_Activa || Tutorial_Variables.Pagina_Actual > 10 || Tutorial_Variables.Bloqueo)
+            {
+                Terminar();
+            }
+            else
+            {
+                Tutorial_Variables.Pagina_Actual++;
+
+                Funciones.Sonido_Push();
+
+                Tutorial_Variables.Pagina_Activa = false;
+
+                Tutorial_Next_C T_N_C = new Tutorial_Next_C(Tutorial_Variables.Pagina_Actual);
+               Terminar();
+            }
+        }
+
+        public override void Terminado()
+        {
+        }
+	}
+}

@@ -1,0 +1,32 @@
+using EngineD.MotorD;
+using EngineD.MotorD.ComportamientosD;
+using EngineD.MotorD.FisicaD;
+using EngineD.MotorD.ActualizablesD;
+
+
+namespace GameV
+{
+    public class Variables_Iniciar : ComportamientoC
+    {
+        public Variables_Iniciar()
+            : base()
+        {
+        }
+
+        public override void Ejecutar()
+        {
+
+        }
+
+        public override void Iniciado()
+        {
+            Variables.Btn_en_Centro = false;
+            Variables.Niveles_Activos = false;
+            Terminar();
+        }
+
+        public override void Terminado()
+        {
+        }
+    }
+}

@@ -1,0 +1,45 @@
+using System.Collections.Generic;
+using Sce.PlayStation.Core.Graphics;
+using Sce.PlayStation.Core;
+
+namespace Motor2D
+{
+	public class ContenedorShaders
+	{
+		internal static Shader ShaderLightMap;
+		internal static Shader ShaderTextura;
+		internal static Shader ShaderMascara;
+		internal static Shader ShaderObjeto;
+		internal static void IniciarShaders()
+		{
+			string archivo = @"/Application/shaders/TextureShader.cgx";
+			string[] atributos = new string[]{
+				"a_Position",
+				"a_TexCoord",
+				"a_Color"
+			};
+			ShaderTextura = new Shader(archivo,atributos, new string[]{"WorldViewProj","ColorTexture","TexelOffset"});
+
+		}
+	}
+	public class Shader
+	{
+		public Dictionary<string, int> Atributos = new Dictionary<string, int> ();
+		public Dictionary<string, int> Uniformes = new Dictionary<string, int> ();
+		public Sce.PlayStation.Core.Graphics.ShaderProgram ShaderInterno;
+
+		public Shader (string Archivo, string[] NombresAtributos, string[] NombresUniformes)
+		{
+			ShaderInterno = new ShaderProgram (Archivo);
+			foreach (var s in NombresAtributos)
+				Atributos.Add (s, ShaderInterno.FindAttribute (s));
+			foreach (var s in NombresUniformes) {
+				Uniformes.Add (s, ShaderInterno.FindUniform (s));
+				var textIndex = ShaderInterno.GetUniformTexture (Uniformes [s]);
+				if (textIndex != -1)
+					Uniformes [s] = textIndex;
+			}
+		}
+
+	}
+}

@@ -1,0 +1,8 @@
+namespace Motor2D
+{
+	public enum ModoRepeticion {
+		Borde,
+		Repetir,
+		Espejo
+	}
+}

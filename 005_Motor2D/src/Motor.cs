@@ -1,0 +1,368 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Diagnostics;
+
+using Sce.PlayStation.Core;
+using Sce.PlayStation.Core.Environment;
+using Sce.PlayStation.Core.Graphics;
+using Sce.PlayStation.Core.Imaging;
+
+namespace Motor2D
+{
+	public class Motor
+	{
+		internal GraphicsContext Graphics;
+		
+		public event EventHandler<FrameEventArgs> NuevoFotograma;
+		
+        private List<Sprite> sprites = new List<Sprite>();
+		public ColorAvanzado ColorFondo = new ColorAvanzado{color = new Vector4(0,0,0,1)};
+        public Camara Camara;
+		
+		private SpriteBatch batch;
+        private MaskedSpriteBatch maskBatch;
+		
+        public OrdenDibujado OrdenarDibujado;
+		
+		//Capa Renderizada Antes del Objeto 3D
+		private List<Sprite> spritesPrimero = new List<Sprite>();
+        private List<MaskedSprite> mascarasPrimero = new List<MaskedSprite>();
+        private List<Objeto> objetosPrimero = new List<Objeto>();
+		
+		//Capa Renderizada Despues del Objeto 3D
+		private List<Sprite> spritesSegundo = new List<Sprite>();
+		private List<MaskedSprite> mascarasSegundo = new List<MaskedSprite>();
+        private List<Objeto> objetosSegundo = new List<Objeto>();
+		
+		//Luces
+		private List<Luz> luces2Destaticas = new List<Luz>();
+		internal List<MapaLuz> mapasDeLuces = new List<MapaLuz>();
+		internal MapaLuz mapaActivo;
+		public ColorAvanzado LuzAmbiental2D = new ColorAvanzado();
+		public Luz Luz3D = new Luz{Color = new ColorAvanzado{color = new Vector4(1,1,1,1)}};
+		public ColorAvanzado LuzAmbiental3D = new ColorAvanzado{color = new Vector4(1,1,1,1)};
+		
+		public bool Pausar;
+		
+        public Motor (GraphicsContext Context, bool ActivarPerspectiva)
+        {
+            Graphics = Context;
+			
+			ContenedorShaders.IniciarShaders();
+			
+
+            float Width = Graphics.GetFrameBuffer().Width;
+            float ViewHeight = Graphics.GetFrameBuffer().Height;
+			
+            Camara = Camara.CrearCamara(Width, ViewHeight, 0, 10000, ActivarPerspectiva);
+			
+            batch = new SpriteBatch(250);
+        }
+		
+		public void LuzDesdeFloats(float ColorR, float ColorG, float ColorB, float X, float Y, float Z, float Modo,
+		                           float Distancia, bool EsLuz3D, int Indice = 0, bool Ambiental = false)
+		{
+		}
+		
+		public void PonerMascara(MaskedSprite NuevaMascara, OrdenRenderizado Posicion)
+        {
+            if(Posicion == OrdenRenderizado.Primero)
+                mascarasPrimero.Add(NuevaMascara);
+            else
+                mascarasSegundo.Add(NuevaMascara);
+        }
+
+        public void QuitarMascara(MaskedSprite LaMascara, OrdenRenderizado Posicion)
+        {
+            if(Posicion == OrdenRenderizado.Primero)
+                mascarasPrimero.Remove(LaMascara);
+            else
+                mascarasSegundo.Remove(LaMascara);
+        }
+
+        public void LimpiarMascaras()
+        {
+            mascarasPrimero.Clear();
+            mascarasSegundo.Clear();
+        }
+		
+		public void PonerLuz2D(Luz LaLuz)
+		{
+			luces2Destaticas.Add(LaLuz);
+		}
+		
+		public void QuitarLuz2D(Luz LaLuz)
+		{
+			luces2Destaticas.Remove(LaLuz);
+		}
+
+		public void LimpiarLuces2D()
+		{
+			luces2Destaticas.Clear();
+		}
+		
+		public MapaLuz GenerarMapaDeLuces(int ResolucionXMapa, int ResolucionYMapa, int AnchoMapa, int AltoMapa,
+		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias, float ZSimulado,
+		                                       ModoRepeticion ModoDeRepeticion)
+		{
+			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, ZSimulado,ModoDeRepeticion);
+			latemp.CalcularMapa(luces2Destaticas);
+			mapasDeLuces.Add(latemp);
+			return latemp;
+		}
+		
+		public MapaLuz GenerarMapaDeLucesAsincrono(int ResolucionXMapa, int ResolucionYMapa, int AnchoMapa, int AltoMapa,
+		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias, float ZSimulado,
+		                                       ModoRepeticion ModoDeRepeticion, EventHandler<EventArgs> CallBackFinalizado)
+		{
+			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, ZSimulado,ModoDeRepeticion);
+			latemp.CalcularMapaAsync(CallBackFinalizado, luces2Destaticas);
+			mapasDeLuces.Add(latemp);
+			return latemp;
+		}
+		
+		public MapaLuz CargarMapaDeLuces(int ResolucionXMapa, int ResolucionYMapa, int AnchoMapa, int AltoMapa,
+		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias,
+		                                       string Archivo, ModoRepeticion ModoDeRepeticion)
+		{
+			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, 0,ModoDeRepeticion);
+			latemp.CargarMapa(Archivo);
+			mapasDeLuces.Add(latemp);
+			return latemp;
+		}
+		
+		public MapaLuz CargarMapaDeLucesAsincrono(int ResolucionXMapa, int ResolucionYMapa, int AnchoMapa, int AltoMapa,
+		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias,
+		                                       string Archivo, ModoRepeticion ModoDeRepeticion, EventHandler<EventArgs> CallBackFinalizado)
+		{
+			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, 0,ModoDeRepeticion);
+			latemp.CargarMapaAsync(CallBackFinalizado, Archivo);
+			mapasDeLuces.Add(latemp);
+			return latemp;
+		}
+		
+		public void SeleccionarMapaDeLuces(MapaLuz ElMapa)
+		{
+			mapaActivo = ElMapa;
+		}
+		
+		public void DestruirMapaDeLuces(MapaLuz ElMapa)
+		{
+			if(mapaActivo == ElMapa)
+				mapaActivo = null;
+			mapasDeLuces.Remove(ElMapa);
+			ElMapa.Dispose();
+		}
+
+		public void LimpiarMapasDeLuces()
+		{
+			foreach(MapaLuz mapatemp in mapasDeLuces)
+			{
+				mapatemp.Dispose();
+			}
+			mapasDeLuces.Clear();
+			
+			mapaActivo = null;
+		}
+		
+		public void PonerSprite(Sprite NuevoSprite, OrdenRenderizado Posicion)
+        {
+            if(Posicion == OrdenRenderizado.Primero)
+                spritesPrimero.Add(NuevoSprite);
+            else
+                spritesSegundo.Add(NuevoSprite);
+        }
+
+        public void QuitarSprite(Sprite ElSprite, OrdenRenderizado Posicion)
+        {
+            if(Posicion == OrdenRenderizado.Primero)
+                spritesPrimero.Remove(ElSprite);
+            else
+                spritesSegundo.Remove(ElSprite);
+        }
+
+        public void LimpiarSprites()
+        {
+            spritesPrimero.Clear();
+            spritesSegundo.Clear();
+        }
+		
+		public void PonerObjeto(Objeto ElObjeto, OrdenRenderizado Posicion)
+        {
+            if(Posicion == OrdenRenderizado.Primero)
+                objetosPrimero.Add(ElObjeto);
+            else
+                objetosSegundo.Add(ElObjeto);
+        }
+
+        public void QuitarObjeto(Objeto ElObjeto, OrdenRenderizado Posicion)
+        {
+            if(Posicion == OrdenRenderizado.Primero)
+                objetosPrimero.Remove(ElObjeto);
+            else
+                objetosSegundo.Remove(ElObjeto);
+        }
+
+        public void LimpiarObjetos()
+        {
+            objetosPrimero.Clear();
+            objetosSegundo.Clear();
+        }
+		
+		private bool Loading = true;
+		private int Loading2;
+		private Sprite spr;
+		private int LimpiarAudio=0;
+		
+		/// Este metodo inicia el loop de dibujado y eventos del motor, debe llamarse al final del Main de la consola.
+		/// 
+		/// NuevoFotograma (FrameEventArgs):	Este evento se ejecuta una vez por cada ciclo del motor. Expone en su variable 
+		/// 									eventoFrame.SegundosTranscurridos los segundos que tardo el frame anterior, 
+		/// 									lo que sirve para multiplicarlo a todas las acciones a ejecutar.
+		/// 
+		/// 									ejemplo: nave.X += pixelesPorSegundo * eventoFrame.SegundosTranscurridos;
+		/// 
+		public void Iniciar()
+		{
+			Stopwatch Stopwatch = new Stopwatch();
+			Stopwatch.Start();
+			
+			var eventoFrame = new FrameEventArgs {};
+			var eventoTouch = new TouchEventArgs {};
+			
+			while(true)
+			{
+				LimpiarAudio++;
+				if(LimpiarAudio > 60)
+				{
+					MotorAudio.MotorAudio.TimerLimpieza();
+					LimpiarAudio = 0;
+				}
+					//Mostrar Sprite de Loading
+					if(Loading)
+					{
+						Loading2++;
+						if(spr == null)
+						{
+							spr = new Sprite("/Application/Texturas/loadingvita.png");
+							spr.X = (int)Camara.ViewportWidth/2-spr.Ancho/2f;
+							spr.Y = (int)Camara.ViewportHeight/2-spr.Alto/2f;
+							spr.Z = 30;
+							PonerSprite(spr, OrdenRenderizado.Primero);
+							
+						}
+						if(Loading2 == 5)
+						{
+							
+							
+							QuitarSprite(spr, OrdenRenderizado.Primero);
+							spr = null;
+							Loading = false;
+							Engine.Motor EMotor = new Engine.Motor();
+							Engine.Motor.ConstruirMotor("PSVita", (int)Camara.ViewportWidth, (int)Camara.ViewportHeight, "en");
+						}
+					}
+					
+					//Ejecuta las tareas encoladas desde otros hilos
+					Invoker.ExecuteTasks();
+                		eventoFrame.SegundosTranscurridos = (float)Stopwatch.ElapsedMilliseconds / 1000f;
+                		
+						Stopwatch.Reset();
+						Stopwatch.Start();
+                		
+						SystemEvents.CheckEvents();
+						
+						if(Pausar)
+						{
+							System.Threading.Thread.Sleep(1);
+						}
+						else {
+										
+                		Graphics.SetClearColor(ColorFondo.color);
+						Graphics.Clear(ClearMask.All);
+                		Sprite.renderedDepths.Clear();
+						
+						if(NuevoFotograma != null)
+							NuevoFotograma(this, eventoFrame);
+						
+						#region Primer Renderizado
+						if(OrdenarDibujado == OrdenDibujado.Predeterminado)
+						{
+							var sprites = from sprite in spritesPrimero
+								group sprite by new {texure = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
+								select grupo;
+
+							foreach (var grupo in sprites.OrderByDescending(t=>t.FirstOrDefault().Z))
+							{
+								foreach(var sprite in grupo.OrderByDescending(t=>t.Z))
+									batch.DibujarSprite(sprite, this);
+							}
+						}
+						else if(OrdenarDibujado == OrdenDibujado.OrdenadoPorZ)
+						{
+							foreach(var sprite in spritesPrimero.OrderByDescending(t=>t.Z))
+									batch.DibujarSprite(sprite, this);
+						}
+						else
+						{
+							foreach(var sprite in spritesPrimero)
+									batch.DibujarSprite(sprite, this);
+						}
+                		
+						batch.FinalizarDibujado(this);
+		
+						//Se renderizan los objetos 3D
+                		foreach(Objeto laostemp in objetosPrimero)
+                		{
+							laostemp.ActualizarMundo();
+							laostemp.Dibujar(this);
+						}
+                		#endregion
+                		
+                    	#region Segundo Renderizado
+						if(spritesSegundo.Count > 0)
+						{
+							if(OrdenarDibujado == OrdenDibujado.Predeterminado)
+							{
+								var sprites = from sprite in spritesSegundo
+								group sprite by new {texure = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
+								select grupo;
+
+								foreach (var grupo in sprites.OrderByDescending(t=>t.FirstOrDefault().Z))
+								{
+									foreach(var sprite in grupo.OrderByDescending(t=>t.Z))
+										batch.DibujarSprite(sprite, this);
+								}
+							}
+							else if(OrdenarDibujado == OrdenDibujado.OrdenadoPorZ)
+							{
+								foreach(var sprite in spritesSegundo.OrderByDescending(t=>t.Z))
+										batch.DibujarSprite(sprite, this);
+							}
+							else
+							{
+								foreach(var sprite in spritesSegundo)
+										batch.DibujarSprite(sprite, this);
+							}
+							batch.FinalizarDibujado(this);
+						}
+						if(objetosSegundo.Count > 0)
+						{
+							foreach(Objeto laostemp in objetosSegundo)
+	                		{
+								laostemp.ActualizarMundo();
+								laostemp.Dibujar(this);
+							}
+						}
+                		#endregion
+                		
+						#region Swap y final
+                		Graphics.SwapBuffers();
+						#endregion
+						}//Fin Pausar
+            } //Fin While            
+	} //Fin Metodo Iniciar
+
+} //Fin Clase Motor
+}//Fin NameSpace Motor2D
