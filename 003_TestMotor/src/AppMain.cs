@@ -27,7 +27,7 @@ namespace TestMotor
 			Engine.Motor.MotorBase = motor;
 			
 			//Lanzo los gráficos por primera vez
-			motor.OrdenarDibujado = OrdenDibujado.Dibujar;
+			motor.OrdenarDibujado = OrdenDibujado.ComoSeDibuje;
 			motor.Iniciar ();
 		}
 
@@ -35,7 +35,7 @@ namespace TestMotor
 		{
 			if(motor != null)
 			{
-				motor.OrdenarDibujado = OrdenDibujado.Ninguno;
+				motor.OrdenarDibujado = OrdenDibujado.ComoSeDibuje;
 			}
 			Eventos.LanzarEntrada();
 			Engine.Motor.NuevoFotograma(sender, e);

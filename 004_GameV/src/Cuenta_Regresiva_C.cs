@@ -1,7 +1,7 @@
 using System;
 using EngineD;
-using EngineD.MotorD;
-using EngineD.MotorD.ComportamientosD;
+using static EngineD.MotorD;
+using static EngineD.MotorD.ComportamientosD;
 
 
 

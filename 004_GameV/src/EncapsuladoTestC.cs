@@ -1,7 +1,7 @@
 using EngineD;
-using EngineD.MotorD;
-using EngineD.MotorD.ActualizablesD;
-using EngineD.MotorD.EncapsuladosD;
+using static EngineD.MotorD;
+using static EngineD.MotorD.ActualizablesD;
+using static EngineD.MotorD.EncapsuladosD;
 using Motor2D;
 
 namespace GameV

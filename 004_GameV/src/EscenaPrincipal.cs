@@ -1,6 +1,4 @@
-using EngineD.MotorD;
-using EngineD.MotorD.Entidades;
-using EngineD.MotorD.Geometria;
+using static EngineD.MotorD;
 
 namespace GameV
 {

@@ -1,6 +1,6 @@
 using EngineD;
-using EngineD.MotorD;
-using EngineD.MotorD.ActualizablesD;
+using static EngineD.MotorD;
+using static EngineD.MotorD.ActualizablesD;
 
 
 

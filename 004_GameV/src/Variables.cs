@@ -1,5 +1,4 @@
 using System.Xml.Serialization;
-using EngineD.Utilidades;
 
 
 namespace GameV

@@ -1,7 +1,6 @@
-using EngineD.MotorD;
-using EngineD.MotorD.ComportamientosD;
-using EngineD.MotorD.FisicaD;
-using EngineD.MotorD.ActualizablesD;
+using static EngineD.MotorD;
+using static EngineD.MotorD.ComportamientosD;
+using static EngineD.MotorD.ActualizablesD;
 
 
 namespace GameV

@@ -259,8 +259,8 @@ namespace Motor2D
 							QuitarSprite(spr, OrdenRenderizado.Primero);
 							spr = null;
 							Loading = false;
-							Engine.Motor EMotor = new Engine.Motor();
-							Engine.Motor.ConstruirMotor("PSVita", (int)Camara.ViewportWidth, (int)Camara.ViewportHeight, "en");
+							object EMotor = Activator.CreateInstance(System.Reflection.Assembly.Load("Engine").GetType("Engine.Motor"));
+							EMotor.GetType().GetMethod("ConstruirMotor").Invoke(null, new object[]{"PSVita", (int)Camara.ViewportWidth, (int)Camara.ViewportHeight, "en"});
 						}
 					}
 					
@@ -287,7 +287,7 @@ namespace Motor2D
 							NuevoFotograma(this, eventoFrame);
 						
 						#region Primer Renderizado
-						if(OrdenarDibujado == OrdenDibujado.Predeterminado)
+						if(OrdenarDibujado == OrdenDibujado.AgrupadoPorTexturas)
 						{
 							var sprites = from sprite in spritesPrimero
 								group sprite by new {texure = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
@@ -323,7 +323,7 @@ namespace Motor2D
                     	#region Segundo Renderizado
 						if(spritesSegundo.Count > 0)
 						{
-							if(OrdenarDibujado == OrdenDibujado.Predeterminado)
+							if(OrdenarDibujado == OrdenDibujado.AgrupadoPorTexturas)
 							{
 								var sprites = from sprite in spritesSegundo
 								group sprite by new {texure = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
