@@ -1,0 +1,47 @@
+' The engine keeps its state in statics: tests run one at a time, each from a clean engine.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Module Entorno
+    ''' <summary>
+    ''' Gives the engine a renderer on the stand-in's screen (once per process), empties it with the
+    ''' engine's own HacerLimpieza and puts a fresh, empty scene in place.
+    ''' </summary>
+    Public Sub EngineLimpio()
+        If MotorD.MotorBase Is Nothing Then
+            MotorD.MotorBase = New Motor2D.Motor(New Sce.PlayStation.Core.Graphics.GraphicsContext(), False)
+        End If
+        If MotorD.EscenaActual IsNot Nothing Then MotorD.EscenaActual.DestruirEscenaInterno()
+        MotorD.HacerLimpieza()
+        MotorD.EscenaActual = New EscenaPrueba()
+    End Sub
+
+    ''' <summary>One engine frame of 1/60 s, in the order Engine.Motor.NuevoFotograma runs it.</summary>
+    Public Sub Fotograma()
+        MotorD.Tiempo = 1 / 60.0F
+        MotorD.LanzarColaDeLLamadas()
+        MotorD.EscenaActual.NuevoFotogramaInterno()
+        MotorD.ComportamientosD.Ejecutar()
+        MotorD.ActualizablesD.LanzarFotogramas()
+        MotorD.EscenaActual.NuevoFotograma()
+        MotorD.EscenaC.DestruirSpritesResiduales()
+    End Sub
+End Module
+
+''' <summary>A scene with no handlers of its own.</summary>
+Public Class EscenaPrueba
+    Inherits MotorD.EscenaC
+    Public Overrides Sub EscenaImportada()
+    End Sub
+    Public Overrides Sub ConstruirEscena()
+    End Sub
+    Public Overrides Sub DestruirEscena()
+    End Sub
+    Public Overrides Sub NuevoFotograma()
+    End Sub
+    Public Overrides Sub ToqueEmpieza(X As Single, Y As Single, ID As Integer)
+    End Sub
+    Public Overrides Sub ToqueMueve(X As Single, Y As Single, ID As Integer)
+    End Sub
+    Public Overrides Sub ToqueTermina(X As Single, Y As Single, ID As Integer)
+    End Sub
+End Class
