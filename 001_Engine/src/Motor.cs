@@ -83,6 +83,8 @@ namespace Engine
 			MotorEntrada.Eventos.PadBotonB+=new EventHandler<BotonEvento>(PadBotonB);
 			MotorEntrada.Eventos.PadBotonC+=new EventHandler<BotonEvento>(PadBotonC);
 			MotorEntrada.Eventos.PadBotonD+=new EventHandler<BotonEvento>(PadBotonD);
+			MotorEntrada.Eventos.PadBotonStart+=new EventHandler<BotonEvento>(PadBotonStart);
+			MotorEntrada.Eventos.PadBotonSelect+=new EventHandler<BotonEvento>(PadBotonSelect);
 			MotorEntrada.Eventos.PadMueve+=new EventHandler<PadEvento>(PadMueve);
 
 
@@ -344,6 +346,36 @@ namespace Engine
 			
 			if(MotorD.EscenaActual!=null){	
 				MotorD.EscenaActual.PadBotonD(e.EstadoBoton);
+			}
+		}
+		
+		//si se produce la pulsación del botón start, llama al método PadBotonStart de EscenaActual y le pasa información sobre si el botón acaba de pulsarse o se lleva pulsado un tiempo
+		static void PadBotonStart(object sender, BotonEvento e)
+		{
+			
+			// Atención el esperar tiempo tiene prioridad sobre todo, ya que sirve para estabilizar el/los motores gráficos antes de que se produzca el cambio a una nueva escena.
+			if(MotorD.EsperarTiempo>0)
+			{
+				return;
+			}
+			
+			if(MotorD.EscenaActual!=null){	
+				MotorD.EscenaActual.PadBotonStart(e.EstadoBoton);
+			}
+		}
+		
+		//si se produce la pulsación del botón select, llama al método PadBotonSelect de EscenaActual y le pasa información sobre si el botón acaba de pulsarse o se lleva pulsado un tiempo
+		static void PadBotonSelect(object sender, BotonEvento e)
+		{
+			
+			// Atención el esperar tiempo tiene prioridad sobre todo, ya que sirve para estabilizar el/los motores gráficos antes de que se produzca el cambio a una nueva escena.
+			if(MotorD.EsperarTiempo>0)
+			{
+				return;
+			}
+			
+			if(MotorD.EscenaActual!=null){	
+				MotorD.EscenaActual.PadBotonSelect(e.EstadoBoton);
 			}
 		}
 		

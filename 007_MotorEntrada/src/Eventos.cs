@@ -78,11 +78,49 @@ namespace MotorEntrada
 		public static void LanzarEntrada()
 		{
 			Tactil();
+			if(Propiedades.UsarPad)
+				Pad();
 		}
 		
 		static bool EstaPulsado(GamePadData Data,GamePadButtons Boton)
 		{
 			return (Data.Buttons & Boton) == Boton;
+		}
+
+		//el pad: PadMueve al cambiar a una dirección nueva; cada botón en cada fotograma que siga pulsado
+		static void Pad()
+		{
+			var current= GamePad.GetData(0);
+
+			float x=(EstaPulsado(current,GamePadButtons.Right)?1:0)-(EstaPulsado(current,GamePadButtons.Left)?1:0);
+			float y=(EstaPulsado(current,GamePadButtons.Up)?1:0)-(EstaPulsado(current,GamePadButtons.Down)?1:0);
+			if((x!=PadX || y!=PadY) && (x!=0 || y!=0) && PadMueve != null)
+			{
+				PadEventoInstancia.X=x;
+				PadEventoInstancia.Y=y;
+				PadMueve(null, PadEventoInstancia);
+			}
+			PadX=x;
+			PadY=y;
+
+			BotonA=LanzarBoton(PadBotonA,current,GamePadButtons.Cross,BotonA);
+			BotonB=LanzarBoton(PadBotonB,current,GamePadButtons.Circle,BotonB);
+			BotonC=LanzarBoton(PadBotonC,current,GamePadButtons.Square,BotonC);
+			BotonD=LanzarBoton(PadBotonD,current,GamePadButtons.Triangle,BotonD);
+			BotonStart=LanzarBoton(PadBotonStart,current,GamePadButtons.Start,BotonStart);
+			BotonSelect=LanzarBoton(PadBotonSelect,current,GamePadButtons.Select,BotonSelect);
+		}
+
+		//EstadoBoton es true en el fotograma en que se pulsa y false mientras sigue pulsado; devuelve si está pulsado
+		static bool LanzarBoton(EventHandler<BotonEvento> Evento,GamePadData Data,GamePadButtons Boton,bool Anterior)
+		{
+			bool pulsado=EstaPulsado(Data,Boton);
+			if(pulsado && Evento != null)
+			{
+				BotonEventoInstancia.EstadoBoton=!Anterior;
+				Evento(null, BotonEventoInstancia);
+			}
+			return pulsado;
 		}
 
 		static void Tactil()
