@@ -51,7 +51,7 @@ namespace Pruebas
 			Assert.True(a2.Visible);
 			Assert.Equal(1, accionados);
 
-			// A touch hides the highlight; the pad's next input shows it again.
+			// A touch hides the highlight.
 			Juego.Tocar(900, 700);
 			Assert.False(a2.Visible);
 			Assert.False(MotorD.UsaPad);
