@@ -971,9 +971,6 @@ Public Class MotorD
                 HaTerminado = True
                 SiguienteComportamiento = Nothing
                 Persistente = False
-                MotorD.ComportamientosD.Eliminar(ID)
-                Sprite = Nothing
-                Objeto = Nothing
                 Actualizable = Nothing
                 MotorD.ComportamientosD.ComportamientosTipo(Nombre).Remove(Me)
                 If Not Sprite Is Nothing Then
@@ -982,6 +979,9 @@ Public Class MotorD
                 If Not Objeto Is Nothing Then
                     MotorD.ComportamientosD.ComportamientosObjetos(Objeto).Remove(Me)
                 End If
+                MotorD.ComportamientosD.Eliminar(ID)
+                Sprite = Nothing
+                Objeto = Nothing
 
             End Sub
 
@@ -1259,6 +1259,7 @@ Public Class MotorD
 
             If Not Resultado.Luz3D Is Nothing Then
                 Dim ElemLuz3D As LuzInfoC = Resultado.Luz3D
+                MotorD.MotorBase.LuzDesdeFloats(ElemLuz3D.R, ElemLuz3D.G, ElemLuz3D.B, ElemLuz3D.X, ElemLuz3D.Y, ElemLuz3D.Z, ElemLuz3D.Modo, ElemLuz3D.Distancia, True)
                 ElemLuz3D = Nothing
             End If
             If Not Resultado.Luces2D Is Nothing Then
@@ -1266,6 +1267,7 @@ Public Class MotorD
                     Dim ElemLuz2D As LuzInfoC
                     For J = 0 To Resultado.Luces2D.Length - 1
                         ElemLuz2D = Resultado.Luces2D(J)
+                        MotorD.MotorBase.LuzDesdeFloats(ElemLuz2D.R, ElemLuz2D.G, ElemLuz2D.B, ElemLuz2D.X, ElemLuz2D.Y, ElemLuz2D.Z, ElemLuz2D.Modo, ElemLuz2D.Distancia, False, J)
                         ElemLuz2D = Nothing
                     Next J
                 End If

@@ -116,12 +116,12 @@ namespace Motor2D
 			vBuffer.SetVertices (3, colores, 0, 0, spriteActual * 4);
 			vBuffer.SetIndices (indices, 0, 0, spriteActual * 6);
 			MotorRender.Graphics.SetVertexBuffer (0, vBuffer);
-			var shader = ContenedorShaders.ShaderObjeto.ShaderInterno;
+			var shader = ContenedorShaders.ShaderMascara.ShaderInterno;
 			MotorRender.Graphics.SetShaderProgram (shader);
-			MotorRender.Graphics.SetTexture (ContenedorShaders.ShaderLightMap.Uniformes["ColorTexture"], texturaActual.texturaInterna);
-			MotorRender.Graphics.SetTexture (ContenedorShaders.ShaderLightMap.Uniformes["mask"], mascaraActual.texturaInterna);
-			shader.SetUniformValue (ContenedorShaders.ShaderLightMap.Uniformes["WorldViewProj"], ref MotorRender.Camara.ViewProjection);
-			shader.SetUniformValue (ContenedorShaders.ShaderLightMap.Uniformes["TexelOffset"], ref texturaActual.TexelOffset);
+			MotorRender.Graphics.SetTexture (ContenedorShaders.ShaderMascara.Uniformes["ColorTexture"], texturaActual.texturaInterna);
+			MotorRender.Graphics.SetTexture (ContenedorShaders.ShaderMascara.Uniformes["mask"], mascaraActual.texturaInterna);
+			shader.SetUniformValue (ContenedorShaders.ShaderMascara.Uniformes["WorldViewProj"], ref MotorRender.Camara.ViewProjection);
+			shader.SetUniformValue (ContenedorShaders.ShaderMascara.Uniformes["TexelOffset"], ref texturaActual.TexelOffset);
 			MotorRender.Graphics.Enable (EnableMode.Blend);
 			MotorRender.Graphics.Disable (EnableMode.DepthTest);
 			MotorRender.Graphics.Enable (EnableMode.CullFace);

@@ -58,11 +58,29 @@ namespace Motor2D
             Camara = Camara.CrearCamara(Width, ViewHeight, 0, 10000, ActivarPerspectiva);
 			
             batch = new SpriteBatch(250);
+            maskBatch = new MaskedSpriteBatch(250);
         }
 		
 		public void LuzDesdeFloats(float ColorR, float ColorG, float ColorB, float X, float Y, float Z, float Modo,
 		                           float Distancia, bool EsLuz3D, int Indice = 0, bool Ambiental = false)
 		{
+			var color = new ColorAvanzado{color = new Vector4(ColorR / 255f, ColorG / 255f, ColorB / 255f, 1)};
+			if(Ambiental)
+			{
+				if(EsLuz3D)
+					LuzAmbiental3D = color;
+				else
+					LuzAmbiental2D = color;
+				return;
+			}
+			if(!EsLuz3D && Indice >= luces2Destaticas.Count)
+				luces2Destaticas.Add(new Luz());
+			var luz = EsLuz3D ? Luz3D : luces2Destaticas[Indice];
+			luz.Color = color;
+			luz.X = X;
+			luz.Y = Y;
+			luz.Z = Z;
+			luz.FactorDistancia = Distancia;
 		}
 		
 		public void PonerMascara(MaskedSprite NuevaMascara, OrdenRenderizado Posicion)
@@ -311,6 +329,9 @@ namespace Motor2D
 						}
                 		
 						batch.FinalizarDibujado(this);
+						foreach(var mascara in mascarasPrimero)
+								maskBatch.DibujarSprite(mascara, this);
+						maskBatch.FinalizarDibujado(this);
 		
 						//Se renderizan los objetos 3D
                 		foreach(Objeto laostemp in objetosPrimero)
@@ -347,6 +368,9 @@ namespace Motor2D
 							}
 							batch.FinalizarDibujado(this);
 						}
+						foreach(var mascara in mascarasSegundo)
+								maskBatch.DibujarSprite(mascara, this);
+						maskBatch.FinalizarDibujado(this);
 						if(objetosSegundo.Count > 0)
 						{
 							foreach(Objeto laostemp in objetosSegundo)

@@ -43,7 +43,9 @@ namespace Sce.PlayStation.Core.Graphics
 		public void SetVertexBuffer(int index, VertexBuffer buffer) { }
 		public void SetShaderProgram(ShaderProgram program) { }
 		public void SetTexture(int index, Texture2D texture) { }
-		public void DrawArrays(DrawMode mode, int first, int count) { }
+		/// Draw calls counted, for a test to see that a draw happened.
+		public int LlamadasDrawArrays { get; private set; }
+		public void DrawArrays(DrawMode mode, int first, int count) { LlamadasDrawArrays++; }
 
 		/// Waits for the next 1/60 s, as vsync does.
 		public void SwapBuffers()
