@@ -77,9 +77,7 @@ namespace Motor2D
 				luces2Destaticas.Add(new Luz());
 			var luz = EsLuz3D ? Luz3D : luces2Destaticas[Indice];
 			luz.Color = color;
-			luz.X = X;
-			luz.Y = Y;
-			luz.Z = Z;
+			luz.Posicion = new Vector3(X, Y, Z);
 			luz.FactorDistancia = Distancia;
 		}
 		
