@@ -834,7 +834,7 @@ Public Class MotorD
                     End If
                     If Not Comportamientos(ID).Sprite Is Nothing Then
                         If ComportamientosSpritesAcciones.ContainsKey(Comportamientos(ID).Sprite) Then
-                            If ComportamientosSpritesAcciones(Comportamientos(ID).Sprite).ContainsKey(Comportamientos(ID).AccionID) Then
+                            If ComportamientosSpritesAcciones(Comportamientos(ID).Sprite).ContainsKey(Comportamientos(ID).AccionID) AndAlso ComportamientosSpritesAcciones(Comportamientos(ID).Sprite)(Comportamientos(ID).AccionID) Is Comportamientos(ID) Then
                                 ComportamientosSpritesAcciones(Comportamientos(ID).Sprite).Remove(Comportamientos(ID).AccionID)
                                 If ComportamientosSpritesAcciones(Comportamientos(ID).Sprite).Count = 0 Then
                                     ComportamientosSpritesAcciones.Remove(Comportamientos(ID).Sprite)
@@ -844,7 +844,7 @@ Public Class MotorD
                     End If
                     If Not Comportamientos(ID).Objeto Is Nothing Then
                         If ComportamientosObjetosAcciones.ContainsKey(Comportamientos(ID).Objeto) Then
-                            If ComportamientosObjetosAcciones(Comportamientos(ID).Objeto).ContainsKey(Comportamientos(ID).AccionID) Then
+                            If ComportamientosObjetosAcciones(Comportamientos(ID).Objeto).ContainsKey(Comportamientos(ID).AccionID) AndAlso ComportamientosObjetosAcciones(Comportamientos(ID).Objeto)(Comportamientos(ID).AccionID) Is Comportamientos(ID) Then
                                 ComportamientosObjetosAcciones(Comportamientos(ID).Objeto).Remove(Comportamientos(ID).AccionID)
                                 If ComportamientosObjetosAcciones(Comportamientos(ID).Objeto).Count = 0 Then
                                     ComportamientosObjetosAcciones.Remove(Comportamientos(ID).Objeto)

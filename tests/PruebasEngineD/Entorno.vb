@@ -25,6 +25,20 @@ Public Module Entorno
         MotorD.EscenaActual.NuevoFotograma()
         MotorD.EscenaC.DestruirSpritesResiduales()
     End Sub
+
+    ''' <summary>A finger down on game point (X, Y) and lifted, routed as Engine.Motor's ToqueEmpieza and ToqueTermina do.</summary>
+    Public Sub Tocar(X As Single, Y As Single)
+        MotorD.ToqueX = X
+        MotorD.ToqueY = Y
+        MotorD.EscenaActual.ToqueEmpieza(X, Y, 0)
+        MotorD.ComportamientosD.ToqueEmpieza()
+        MotorD.EncapsuladosD.ToqueEmpieza()
+        MotorD.ActualizablesD.ToqueEmpieza()
+        MotorD.EscenaActual.ToqueTermina(X, Y, 0)
+        MotorD.ComportamientosD.ToqueTermina()
+        MotorD.EncapsuladosD.ToqueTermina()
+        MotorD.ActualizablesD.ToqueTermina()
+    End Sub
 End Module
 
 ''' <summary>A scene with no handlers of its own.</summary>
