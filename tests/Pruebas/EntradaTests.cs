@@ -32,18 +32,11 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void UnDedoQueBajaSeMueveYSeLevantaDaSusEventosEnCoordenadasDeJuego()
+		public void LosDedosBajanSeMuevenYSeLevantanEnCoordenadasDeJuegoConSuID()
 		{
 			Juego.Arrancar();
-			Assert.Equal(new[] { "E0 512.0 384.0", "M0 -165.6 0.0", "T0 -165.6 0.0" }, Toques("480,272", "0,0", ""));
-		}
-
-		[Fact]
-		public void DosDedosConservanSusID()
-		{
-			Juego.Arrancar();
-			Assert.Equal(new[] { "E0 512.0 384.0", "E1 1189.6 768.0", "M0 512.0 0.0", "M1 1189.6 768.0", "T0 512.0 0.0", "T1 1189.6 768.0" },
-				Toques("480,272 960,544", "480,0 960,544", ""));
+			Assert.Equal(new[] { "E0 512.0 384.0", "M0 -165.6 0.0", "E1 1189.6 768.0", "M0 -165.6 0.0", "M1 512.0 0.0", "T0 -165.6 0.0", "T1 512.0 0.0" },
+				Toques("480,272", "0,0 960,544", "0,0 480,0", ""));
 		}
 	}
 }

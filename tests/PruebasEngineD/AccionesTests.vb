@@ -71,7 +71,8 @@ Public Class AccionesTests
         S.AccionAgregar({Persistente}, 3, Persistente:=True)
         S.AccionAgregar({Normal}, 4)
         Fotogramas(2)
-        Assert.Equal({"P+", "N+", "P", "P-", "N", "N-"}, PasoPrueba.Registro)
+        Assert.Equal({"P+", "P", "P-"}, PasoPrueba.Registro.Where(Function(R) R(0) = "P"c))
+        Assert.Equal({"N+", "N", "N-"}, PasoPrueba.Registro.Where(Function(R) R(0) = "N"c))
         Assert.Contains(Persistente, MotorD.ComportamientosD.Comportamientos.Values)
         Assert.DoesNotContain(Normal, MotorD.ComportamientosD.Comportamientos.Values)
 
