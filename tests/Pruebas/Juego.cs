@@ -63,6 +63,31 @@ namespace Pruebas
 			}
 		}
 
+		/// Asks for a scene change as the game does and runs frames until that scene's file is in.
+		public static void Escena(string nombre)
+		{
+			GameV.Funciones.Escena_Cambiar(nombre);
+			Hasta(() => MotorD.EscenaActual.NombreEscena == nombre && !MotorD.EscenaActual.EscenaHayQueCambiar);
+		}
+
+		/// Starts the game, goes to that level and touches the setup panel's OK: the round runs.
+		public static void Ronda(int nivel)
+		{
+			Arrancar();
+			Escena("Escena_" + nivel);
+			Tocar("selector_CANCEL");
+			Hasta(() => !GameV.Variables.Panel_Activo);
+		}
+
+		/// From now on, what the stand-in's speaker prints ("sound: …", "music: …") goes to the
+		/// returned writer.
+		public static StringWriter Escuchar()
+		{
+			var salida = new StringWriter();
+			Console.SetOut(salida);
+			return salida;
+		}
+
 		/// The panel pixel that shows game point (x, y), as an input token.
 		public static string Punto(float x, float y)
 		{
