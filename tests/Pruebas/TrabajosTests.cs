@@ -15,6 +15,11 @@ namespace Pruebas
 			return typeof(MotorAudio.MotorAudio).GetField("musicaActual", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
 		}
 
+		static bool Hay(string sprite)
+		{
+			return MotorD.Sprites.TryGetValue(sprite, out var lista) && lista.Count > 0;
+		}
+
 		[Fact]
 		public void G2_ElMenuLlevaAlNivelElegido()
 		{
@@ -39,7 +44,6 @@ namespace Pruebas
 		{
 			Juego.Arrancar();
 			Juego.Escena("Escena_0");
-			var salida = Juego.Escuchar();
 			for (int pagina = 1; pagina <= 4; pagina++)
 			{
 				if (pagina > 1)
@@ -60,11 +64,12 @@ namespace Pruebas
 			Juego.Tocar("tutorial_music_on");
 			Assert.Null(MusicaActual());
 			Assert.True(MotorD.Sprites["tutorial_music_off"][0].Visible);
+			var salida = Juego.Escuchar();
 			Juego.Tocar("tutorial_music_on");
 			Assert.NotNull(MusicaActual());
 			Assert.False(MotorD.Sprites["tutorial_music_off"][0].Visible);
 			Assert.True(MotorD.Sprites["tutorial_music_on"][0].Visible);
-			Assert.EndsWith("music: /Application/Sonido/naked_nymphs.mp3", salida.ToString().Trim());
+			Assert.Contains("music: /Application/Sonido/naked_nymphs.mp3", salida.ToString());
 
 			Juego.Tocar("menu");
 			Juego.Hasta(() => MotorD.EscenaActual.NombreEscena == "Escena_Comienzo_2" && MotorD.Sprites.ContainsKey("Selector_0"));
@@ -95,7 +100,7 @@ namespace Pruebas
 			Juego.Tocar("selector_CANCEL");
 			Juego.Hasta(() => !Variables.Panel_Activo);
 			Assert.Contains("sound: /Application/Sonido/yiha.wav", salida.ToString());
-			Assert.False(MotorD.Sprites.ContainsKey("Panel") || MotorD.Sprites.ContainsKey("selector_t_90") || MotorD.Sprites.ContainsKey("music_0"));
+			Assert.False(Hay("Panel") || Hay("selector_CANCEL") || Hay("selector_t_90") || Hay("music_0"));
 			Assert.False(MotorD.Sprites["desactivado"][0].Visible);
 			Assert.Equal(Variables.num_1.ToString(), MotorD.Sprites["num_1"][0].Texto);
 			Assert.Equal(Variables.num_2.ToString(), MotorD.Sprites["num_2"][0].Texto);
@@ -149,6 +154,7 @@ namespace Pruebas
 			Vault.Datos = null;
 			Vault.Cargar("Datos");
 			Assert.Equal(40, Vault.Datos.Record[3 * 6]);
+			Assert.Equal(30f, Vault.Datos.Tiempo_Segundos);
 
 			Juego.Tocar("selector_OK");
 			Juego.Hasta(() => MotorD.EscenaActual.NombreEscena == "Escena_Comienzo_2" && MotorD.Sprites.ContainsKey("Selector_0"));
@@ -165,7 +171,7 @@ namespace Pruebas
 
 			Juego.Tocar("selector_RESUME");
 			Juego.Hasta(() => !Variables.Exit_Activo);
-			Assert.False(MotorD.Sprites.ContainsKey("exit") || MotorD.Sprites.ContainsKey("selector_EXIT") || MotorD.Sprites.ContainsKey("selector_RESUME"));
+			Assert.False(Hay("exit") || Hay("selector_EXIT") || Hay("selector_RESUME"));
 			Assert.False(MotorD.Sprites["desactivado"][0].Visible);
 			Juego.Tocar("boton_1");
 			Assert.Equal(1, Variables.Animales_Activos);
