@@ -60,6 +60,12 @@ namespace Pruebas
 			Assert.Equal(1194, MotorD.Sprites["tutorial_4"][0].X);
 			Assert.False(MotorD.Sprites["tutorial_5"][0].Visible);
 			Assert.True(MotorD.Sprites["tutorial_2"][0].Visible);
+			// Forward again: page 5 is there already and is not made twice.
+			Juego.Tocar("next");
+			Juego.Hasta(() => Tutorial_Variables.Pagina_Activa && !Tutorial_Variables.Bloqueo);
+			Assert.Single(MotorD.Sprites["tutorial_5"]);
+			Juego.Tocar("back");
+			Juego.Hasta(() => Tutorial_Variables.Pagina_Activa);
 
 			Juego.Tocar("tutorial_music_on");
 			Assert.Null(MusicaActual());
