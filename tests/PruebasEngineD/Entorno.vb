@@ -4,7 +4,8 @@
 Public Module Entorno
     ''' <summary>
     ''' Gives the engine a renderer on the stand-in's screen (once per process), empties it with the
-    ''' engine's own HacerLimpieza and puts a fresh, empty scene in place.
+    ''' engine's own HacerLimpieza and puts a fresh scene in place (the game's main scene, not built:
+    ''' its handlers are empty).
     ''' </summary>
     Public Sub EngineLimpio()
         If MotorD.MotorBase Is Nothing Then
@@ -12,7 +13,7 @@ Public Module Entorno
         End If
         If MotorD.EscenaActual IsNot Nothing Then MotorD.EscenaActual.DestruirEscenaInterno()
         MotorD.HacerLimpieza()
-        MotorD.EscenaActual = New EscenaPrueba()
+        MotorD.EscenaActual = New GameV.EscenaPrincipal()
     End Sub
 
     ''' <summary>One engine frame of 1/60 s, in the order Engine.Motor.NuevoFotograma runs it.</summary>
@@ -40,22 +41,3 @@ Public Module Entorno
         MotorD.ActualizablesD.ToqueTermina()
     End Sub
 End Module
-
-''' <summary>A scene with no handlers of its own.</summary>
-Public Class EscenaPrueba
-    Inherits MotorD.EscenaC
-    Public Overrides Sub EscenaImportada()
-    End Sub
-    Public Overrides Sub ConstruirEscena()
-    End Sub
-    Public Overrides Sub DestruirEscena()
-    End Sub
-    Public Overrides Sub NuevoFotograma()
-    End Sub
-    Public Overrides Sub ToqueEmpieza(X As Single, Y As Single, ID As Integer)
-    End Sub
-    Public Overrides Sub ToqueMueve(X As Single, Y As Single, ID As Integer)
-    End Sub
-    Public Overrides Sub ToqueTermina(X As Single, Y As Single, ID As Integer)
-    End Sub
-End Class
