@@ -6,8 +6,7 @@ using System.IO;
 
 namespace Sce.PlayStation.Core.Audio
 {
-	public enum SoundStatus { Stopped, Playing }
-	public enum BgmStatus { Stopped, Playing }
+	public enum SoundStatus { Stopped }
 
 	public class Sound : IDisposable
 	{
@@ -34,7 +33,6 @@ namespace Sce.PlayStation.Core.Audio
 		public float Pan { get; set; }
 		public SoundStatus Status { get { return SoundStatus.Stopped; } }
 		public void Play() { Altavoz.Sonar("sound", archivo); }
-		public void Stop() { }
 		public void Dispose() { }
 	}
 
@@ -44,7 +42,6 @@ namespace Sce.PlayStation.Core.Audio
 		internal BgmPlayer(string archivo) { this.archivo = archivo; }
 		public float Volume { get; set; }
 		public bool Loop { get; set; }
-		public BgmStatus Status { get { return BgmStatus.Stopped; } }
 		public void Play() { Altavoz.Sonar("music", archivo); }
 		public void Stop() { }
 		public void Dispose() { }

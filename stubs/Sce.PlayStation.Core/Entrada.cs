@@ -34,7 +34,7 @@ namespace Sce.PlayStation.Core.Environment
 
 namespace Sce.PlayStation.Core.Input
 {
-	public enum TouchStatus { None, Down, Up, Move, Canceled }
+	public enum TouchStatus { Down, Move }
 
 	public struct TouchData
 	{

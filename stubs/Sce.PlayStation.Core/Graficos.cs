@@ -10,13 +10,13 @@ using StbImageSharp;
 
 namespace Sce.PlayStation.Core.Graphics
 {
-	public enum ClearMask { None = 0, Color = 1, Depth = 2, Stencil = 4, All = 7 }
-	public enum EnableMode { None, Blend, CullFace, DepthTest }
-	public enum BlendFuncMode { Add, Subtract, ReverseSubtract }
-	public enum BlendFuncFactor { Zero, One, SrcColor, OneMinusSrcColor, SrcAlpha, OneMinusSrcAlpha, DstColor, OneMinusDstColor, DstAlpha, OneMinusDstAlpha }
-	public enum DrawMode { Points, Lines, LineStrip, Triangles, TriangleStrip, TriangleFan }
-	public enum CullFaceMode { None, Front, Back, FrontAndBack }
-	public enum CullFaceDirection { Cw, Ccw }
+	public enum ClearMask { All }
+	public enum EnableMode { Blend, CullFace, DepthTest }
+	public enum BlendFuncMode { Add }
+	public enum BlendFuncFactor { One, SrcAlpha, OneMinusSrcAlpha, DstColor }
+	public enum DrawMode { Triangles }
+	public enum CullFaceMode { Back }
+	public enum CullFaceDirection { Cw }
 	public enum VertexFormat { Float2, Float3, Float4 }
 	public enum TextureWrapMode { ClampToEdge, Repeat }
 	public enum PixelFormat { Rgba, RgbaH }
@@ -27,7 +27,7 @@ namespace Sce.PlayStation.Core.Graphics
 		public int Height { get; internal set; }
 	}
 
-	public class GraphicsContext : IDisposable
+	public class GraphicsContext
 	{
 		readonly FrameBuffer frameBuffer = new FrameBuffer { Width = 960, Height = 544 };
 		readonly Stopwatch reloj = Stopwatch.StartNew();
@@ -59,29 +59,24 @@ namespace Sce.PlayStation.Core.Graphics
 			if (espera > 0)
 				Thread.Sleep(espera);
 		}
-
-		public void Dispose() { }
 	}
 
-	public class VertexBuffer : IDisposable
+	public class VertexBuffer
 	{
-		public int VertexCount { get; private set; }
 		public int IndexCount { get; private set; }
 
 		public VertexBuffer(int vertexCount, int indexCount, params VertexFormat[] formats)
 		{
-			VertexCount = vertexCount;
 			IndexCount = indexCount;
 		}
 
 		public void SetVertices(int stream, Array vertices, int to, int from, int count) { }
 		public void SetIndices(ushort[] indices, int to, int from, int count) { }
 		public void SetIndices(ushort[] indices) { }
-		public void Dispose() { }
 	}
 
 	/// Answers attribute and uniform lookups from its own table of the names it was asked for.
-	public class ShaderProgram : IDisposable
+	public class ShaderProgram
 	{
 		readonly Dictionary<string, int> atributos = new Dictionary<string, int>();
 		readonly Dictionary<string, int> uniformes = new Dictionary<string, int>();
@@ -109,7 +104,6 @@ namespace Sce.PlayStation.Core.Graphics
 		public void SetUniformValue(int index, ref Vector2 value) { }
 		public void SetUniformValue(int index, ref Vector3 value) { }
 		public void SetUniformValue(int index, ref Matrix4 value) { }
-		public void Dispose() { }
 	}
 
 	public class Texture2D : IDisposable
