@@ -79,10 +79,10 @@ Public Class DivisionEspacial
         Dim ColI, ColD, FilaI, FilaA As Integer
         ' With TamCelda 100, X 250 and Ancho 120, this gives columns 2 to 3 (370 \ 100). CInt
         ' rounds before the integer division.
-        ColI = CInt(Sprite.X) \ TamCelda
+        ColI = Math.Max(CInt(Sprite.X) \ TamCelda, 0)
         ColD = CInt(Sprite.X + Sprite.Ancho) \ TamCelda
         ColD = Math.Min(ColD, Columnas - 1)
-        FilaI = CInt(Sprite.Y) \ TamCelda
+        FilaI = Math.Max(CInt(Sprite.Y) \ TamCelda, 0)
         FilaA = CInt(Sprite.Y + Sprite.Alto) \ TamCelda
         FilaA = Math.Min(FilaA, Filas - 1)
 

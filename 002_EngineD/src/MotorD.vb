@@ -577,6 +577,7 @@ Public Class MotorD
                 If ComportamientosAcciones.ContainsKey(AccionID) Then
                     If ComportamientosAcciones(AccionID).Count > 0 Then
 
+                        ComportamientosAcciones(AccionID)(0).HaTerminado = False
                         ComportamientosAcciones(AccionID)(0).Iniciado()
                         ComportamientosAcciones(AccionID)(0).HaIniciado = True
                         ComportamientosAcciones(AccionID)(0).Activo = True
@@ -588,12 +589,14 @@ Public Class MotorD
                 ' with this ID, or the lookup throws KeyNotFoundException. The same holds for
                 ' objects below.
                 If Not Sprite Is Nothing Then
+                    ComportamientosSpritesAcciones(Sprite)(AccionID).HaTerminado = False
                     ComportamientosSpritesAcciones(Sprite)(AccionID).Iniciado()
                     ComportamientosSpritesAcciones(Sprite)(AccionID).HaIniciado = True
                     ComportamientosSpritesAcciones(Sprite)(AccionID).Activo = True
                     Return
                 End If
                 If Not Objeto Is Nothing Then
+                    ComportamientosObjetosAcciones(Objeto)(AccionID).HaTerminado = False
                     ComportamientosObjetosAcciones(Objeto)(AccionID).Iniciado()
                     ComportamientosObjetosAcciones(Objeto)(AccionID).HaIniciado = True
                     ComportamientosObjetosAcciones(Objeto)(AccionID).Activo = True
@@ -808,6 +811,7 @@ Public Class MotorD
                         End If
                         If Not Comportamientos(ID).SiguienteComportamiento.Veces = 0 Then
                             Comportamientos(ID).SiguienteComportamiento.HaIniciado = True
+                            Comportamientos(ID).SiguienteComportamiento.HaTerminado = False
                             Comportamientos(ID).SiguienteComportamiento.Activo = True
                             Comportamientos(ID).SiguienteComportamiento.Iniciado()
                         End If
@@ -913,7 +917,7 @@ Public Class MotorD
             ''' </summary>
             Public Sub Terminar()
                 ' HaTerminado makes Terminado and the AccionTerminada notice run once per run;
-                ' it is reset below when a link repeats in place.
+                ' it is reset wherever a run starts: Iniciar, Siguiente and a repeat in place below.
                 If Not HaTerminado Then
                     Terminado()
                     If Me.AccionID <> 0 Then

@@ -37,7 +37,7 @@ namespace Motor2D
 			targetPosition = new Vector3((xObjetivo + DesplazamientoX), (yObjetivo + DesplazamientoY), zObjetivo);
 			view = Matrix4.LookAt(cameraPosition, targetPosition, new Vector3(0.0f, -1.0f, 0.0f));
 			
-			ViewProjection = Matrix4.Identity * view * projection;
+			ViewProjection = projection * view * Matrix4.Identity;
 			View = view;
 			ViewInverse = Matrix4.Inverse(view);
 		}

@@ -300,7 +300,7 @@ namespace Motor2D
 			float h1 = H * 6f;
 
             int i = (h1 == 6f) ? 0 : (int)h1;
-            float f = h1 - i;
+            float f = (h1 == 6f) ? 0f : h1 - i;
             float p = V * (1f - S);
             float q = V * (1f - S * f);
             float t = V * (1f - S * (1f - f));

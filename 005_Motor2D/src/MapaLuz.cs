@@ -193,9 +193,9 @@ namespace Motor2D
 							float distancia = (distanciaX * distanciaX) + (distanciaY * distanciaY) + (distanciaZ * distanciaZ); //Se calcula el cuadrado de las distancias
 							float atenuacion = luztemp.FactorDistancia / distancia; //Factor de distancia basado en la fuerza de la luz
 					
-							data[(x + (y * ancho)) * 4] += (byte)(luztemp.Color.Rf * atenuacion * Potencia / 40f);
-							data[(x + (y * ancho)) * 4 + 1] += (byte)(luztemp.Color.Gf * atenuacion * Potencia / 40f);
-							data[(x + (y * ancho)) * 4 + 2] += (byte)(luztemp.Color.Bf * atenuacion * Potencia / 40f);
+							data[(x + (y * ancho)) * 4] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4] + (byte)(luztemp.Color.Rf * atenuacion * Potencia / 40f));
+							data[(x + (y * ancho)) * 4 + 1] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4 + 1] + (byte)(luztemp.Color.Gf * atenuacion * Potencia / 40f));
+							data[(x + (y * ancho)) * 4 + 2] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4 + 2] + (byte)(luztemp.Color.Bf * atenuacion * Potencia / 40f));
 						}
 					}
 		}

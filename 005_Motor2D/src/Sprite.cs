@@ -76,7 +76,7 @@ namespace Motor2D
 			float anchoAcumulado = 0;
 
 			foreach (char letra in texto) {
-				altoMaximo = fuente [letra].Alto;
+				altoMaximo = Math.Max (altoMaximo, fuente [letra].Alto);
 				anchoAcumulado += fuente [letra].Ancho;
 			}
 
@@ -97,7 +97,7 @@ namespace Motor2D
 			
 			foreach(char letra in texto)
 			{
-				altoMaximo = fuente[letra].Alto;
+				altoMaximo = Math.Max(altoMaximo, fuente[letra].Alto);
 				anchoAcumulado += fuente[letra].Ancho;
 			}
 			escalaTexto = Alto/altoMaximo;
@@ -214,7 +214,7 @@ namespace Motor2D
 			
 			foreach(char letra in texto)
 			{
-				altoMaximo = fuente[letra].Alto;
+				altoMaximo = Math.Max(altoMaximo, fuente[letra].Alto);
 				anchoAcumulado += fuente[letra].Ancho;
 			}
 			

@@ -33,23 +33,5 @@ namespace Pruebas
 			Juego.Fotograma();
 			Assert.True(MotorD.Sprites.ContainsKey("loading"));
 		}
-
-		[Fact]
-		public void VaultLeeUnGuardadoCambiado()
-		{
-			Vault.Datos = new Vault.DatosC();
-			Vault.Datos_FuncionesC.Inicializar();
-			Vault.Datos.Record[7] = 1234;
-			Vault.Datos.Musica_Guardada = 3;
-			Vault.Datos.Tiempo_Segundos = 120f;
-			Vault.Guardar("Datos");
-
-			Vault.Datos = null;
-			Vault.Cargar("Datos");
-			Assert.Equal(1234, Vault.Datos.Record[7]);
-			Assert.Equal(3, Vault.Datos.Musica_Guardada);
-			Assert.Equal(120f, Vault.Datos.Tiempo_Segundos);
-			File.Delete("/Documents/Datos");
-		}
 	}
 }

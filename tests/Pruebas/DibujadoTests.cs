@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using Motor2D;
 using Sce.PlayStation.Core.Graphics;
@@ -45,6 +46,23 @@ namespace Pruebas
 
 			// The loading sprite and one mask in each layer.
 			Assert.Equal(3, PrimerFotograma(motor, contexto));
+		}
+
+		[Fact]
+		public void ElTamanoDeUnTextoTomaLaLetraMasAlta()
+		{
+			var sprite = new Sprite {
+				Fuente = new Dictionary<char, LetraFuente> {
+					['A'] = new LetraFuente { Alto = 64, Ancho = 40 },
+					['b'] = new LetraFuente { Alto = 32, Ancho = 30 }
+				},
+				Texto = "Ab"
+			};
+			Assert.Equal(new[] { 70f, 64 }, new[] { sprite.AnchoTexto, sprite.AltoTexto });
+			sprite.AltoTexto = 128;
+			Assert.Equal(140, sprite.AnchoTexto);
+			sprite.AnchoTexto = 70;
+			Assert.Equal(64, sprite.AltoTexto);
 		}
 	}
 }

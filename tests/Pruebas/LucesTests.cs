@@ -1,3 +1,4 @@
+using System.Reflection;
 using Motor2D;
 using Sce.PlayStation.Core.Graphics;
 using Xunit;
@@ -21,6 +22,24 @@ namespace Pruebas
 			Assert.Equal(new[] { 0f, 1, 0 }, new[] { motor.LuzAmbiental3D.Rf, motor.LuzAmbiental3D.Gf, motor.LuzAmbiental3D.Bf });
 			Assert.Equal(new[] { 0f, 0, 1 }, new[] { motor.LuzAmbiental2D.Rf, motor.LuzAmbiental2D.Gf, motor.LuzAmbiental2D.Bf });
 			Assert.Equal(new[] { 0f, 7 }, new[] { motor.Luz3D.X, luz.X });
+		}
+
+		[Fact]
+		public void ElMapaDeLucesSumaLasLucesHastaElMaximo()
+		{
+			var luz = new Luz { FactorDistancia = 8000 };
+			luz.Color.AsignarRGBAf(1, 1, 1, 1);
+			// The map's pixels as CalcularMapa computes them, before they go to the texture.
+			byte[] Pixeles(params Luz[] luces)
+			{
+				var mapa = new MapaLuz(1, 1, 1, 1, 0, 0, 1, 0, 1, ModoRepeticion.Borde);
+				typeof(MapaLuz).GetMethod("GenerarData", BindingFlags.NonPublic | BindingFlags.Instance, new[] { typeof(Luz[]) }).Invoke(mapa, new object[] { luces });
+				return (byte[])typeof(MapaLuz).GetField("data", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(mapa);
+			}
+
+			// One light gives 200 at the pixel; two give 400, held at 255.
+			Assert.Equal(new byte[] { 200, 200, 200, 0 }, Pixeles(luz));
+			Assert.Equal(new byte[] { 255, 255, 255, 0 }, Pixeles(luz, luz));
 		}
 	}
 }

@@ -60,9 +60,11 @@ namespace Pruebas
 		public void SinSuperarElRecordNoSeGuarda()
 		{
 			Juego.Ronda(5);
-			Vault.Datos.Record[Funciones.Record_Array_Indice()] = 50;
+			int indice = Funciones.Record_Array_Indice();
+			Vault.Datos.Record[indice] = 50;
+			Vault.Guardar("Datos");
 			Variables.Record = 50;
-			Variables.Score = 50;
+			Variables.Score = 40;
 			var salida = Juego.Escuchar();
 			Variables.Time = 0;
 			Juego.Hasta(() => MotorD.Sprites.ContainsKey("panel_final"));
@@ -71,6 +73,9 @@ namespace Pruebas
 			Assert.False(MotorD.Sprites["new_record"][0].Visible);
 			Assert.Equal(50, Variables.Record);
 			Assert.Equal("50", MotorD.Sprites["Record"][0].Texto);
+			Vault.Datos = null;
+			Vault.Cargar("Datos");
+			Assert.Equal(50, Vault.Datos.Record[indice]);
 		}
 	}
 }

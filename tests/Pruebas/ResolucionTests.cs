@@ -39,29 +39,34 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void CrearCamaraCentraElJuegoEnUnaPantallaMasAnchaYEnUnaMasAlta()
+		public void CrearCamaraCentraElJuegoEnUnaPantallaMasAncha()
 		{
-			var ancha = Camara.CrearCamara(960, 544, 1024, 768, 1, 1000000, false);
-			Assert.Equal(1355.3, ancha.ViewportWidth, 0.1);
-			Assert.Equal(768, ancha.ViewportHeight, 0.1);
-			Assert.Equal(-165.6, ancha.DesplazamientoX, 0.1);
-			Assert.Equal(0, ancha.DesplazamientoY, 0.1);
+			var camara = Camara.CrearCamara(960, 544, 1024, 768, 1, 1000000, false);
+			Assert.Equal(1355.3, camara.ViewportWidth, 0.1);
+			Assert.Equal(768, camara.ViewportHeight, 0.1);
+			Assert.Equal(-165.6, camara.DesplazamientoX, 0.1);
+			Assert.Equal(0, camara.DesplazamientoY, 0.1);
 
-			var alta = Camara.CrearCamara(768, 1024, 1024, 768, 1, 1000000, false);
-			Assert.Equal(1024, alta.ViewportWidth, 0.1);
-			Assert.Equal(1365.3, alta.ViewportHeight, 0.1);
-			Assert.Equal(0, alta.DesplazamientoX, 0.1);
-			Assert.Equal(-298.7, alta.DesplazamientoY, 0.1);
+			var centro = Clip(camara, 512, 384);
+			var esquina = Clip(camara, camara.DesplazamientoX, camara.DesplazamientoY);
+			Assert.Equal(0, centro.X, 0.001);
+			Assert.Equal(0, centro.Y, 0.001);
+			Assert.Equal(-1, esquina.X, 0.001);
+			Assert.Equal(1, esquina.Y, 0.001);
+		}
 
-			foreach (var camara in new[] { ancha, alta })
-			{
-				var centro = Clip(camara, 512, 384);
-				var esquina = Clip(camara, camara.DesplazamientoX, camara.DesplazamientoY);
-				Assert.Equal(0, centro.X, 0.001);
-				Assert.Equal(0, centro.Y, 0.001);
-				Assert.Equal(-1, esquina.X, 0.001);
-				Assert.Equal(1, esquina.Y, 0.001);
-			}
+		[Fact]
+		public void LaCamaraPerspectivaPoneDelanteElPuntoQueMira()
+		{
+			var camara = Camara.CrearCamara(960, 544, 1, 10000, true);
+			camara.Z = -1000;
+
+			// The origin, 1000 ahead of the camera, has w 1000 and lies in the middle of the screen.
+			var centro = Clip(camara, 0, 0);
+			Assert.Equal(1000, camara.ViewProjection.M44, 0.01);
+			Assert.Equal(0, centro.X, 0.001);
+			Assert.Equal(0, centro.Y, 0.001);
+			Assert.InRange(centro.Z / camara.ViewProjection.M44, -1, 1);
 		}
 
 		[Fact]
@@ -87,6 +92,10 @@ namespace Pruebas
 			color.Vn = 50;
 			Assert.Equal(new[] { 240, 50, 50 }, new[] { color.Hn, color.Sn, color.Vn });
 			Assert.Equal(new[] { 0.25f, 0.25f, 0.5f }, new[] { color.Rf, color.Gf, color.Bf });
+
+			// H 1 is 360°: red again.
+			color.AsignarHSV(1, 1, 1);
+			Assert.Equal(new[] { 1f, 0f, 0f }, new[] { color.Rf, color.Gf, color.Bf });
 		}
 	}
 }

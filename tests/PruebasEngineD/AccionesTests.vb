@@ -57,7 +57,8 @@ Public Class AccionesTests
 
         Fotogramas(4)
 
-        Assert.Equal({"A+", "A", "B+", "B", "A+", "A", "B+", "B"}, PasoPrueba.Registro.Where(Function(R) Not R.EndsWith("-")))
+        ' Every run ends with Terminado, the second ones too.
+        Assert.Equal({"A+", "A", "A-", "B+", "B", "B-", "A+", "A", "A-", "B+", "B", "B-"}, PasoPrueba.Registro)
         Assert.Empty(MotorD.ComportamientosD.Comportamientos)
     End Sub
 
@@ -81,6 +82,11 @@ Public Class AccionesTests
         S.Accion(3)
         Fotogramas(2)
         Assert.Equal({"P"}, PasoPrueba.Registro)
+        ' Iniciar starts it as a new run, which ends with Terminado.
+        PasoPrueba.Registro.Clear()
+        MotorD.ComportamientosD.Iniciar(3, S)
+        Fotogramas(2)
+        Assert.Equal({"P+", "P", "P-"}, PasoPrueba.Registro)
     End Sub
 
     <Fact>
@@ -115,12 +121,12 @@ Public Class AccionesTests
         PasoPrueba.Registro.Clear()
         SpriteNuevo("boton").AccionAgregar({New PasoPrueba("T")}, 7, Iniciar:=False, Persistente:=True, Tocable:=True)
 
-        Tocar(99, 120)
-        Tocar(150, 120)
+        Tocar(98, 120)
+        Tocar(151, 120)
         Assert.Empty(PasoPrueba.Registro)
 
-        Tocar(100, 100)
-        Tocar(149, 149)
+        Tocar(101, 101)
+        Tocar(148, 148)
         Assert.Equal({"T+", "T-", "T+", "T-"}, PasoPrueba.Registro)
     End Sub
 End Class

@@ -57,7 +57,8 @@ Public Class ActualizablesTests
         Tocar(130, 130)
         Tocar(110, 110)
         Tocar(300, 300)
-        Assert.Equal({"e*", "a*", "a*"}, PasoPrueba.Registro)
+        ' Each frame also logs the actualizables' names; the touches are the starred entries.
+        Assert.Equal({"e*", "a*", "a*"}, PasoPrueba.Registro.Where(Function(R) R.EndsWith("*")))
 
         ' The lowest Z is on top; the setting takes effect on the next frame.
         MotorD.ToqueSuperior = True
@@ -65,7 +66,7 @@ Public Class ActualizablesTests
         PasoPrueba.Registro.Clear()
         Tocar(130, 130)
         Tocar(110, 110)
-        Assert.Equal({"e*", "a*"}, PasoPrueba.Registro)
+        Assert.Equal({"e*", "a*"}, PasoPrueba.Registro.Where(Function(R) R.EndsWith("*")))
         MotorD.ToqueSuperior = False
         Fotograma()
     End Sub

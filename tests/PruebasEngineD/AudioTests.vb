@@ -49,10 +49,13 @@ Public Class AudioTests
                    End Sub, "Prueba_efecto.wav", "Prueba_musica.mp3")
 
         MotorD.HacerLimpieza(False)
-        ConSonidos(Sub()
-                       MotorD.Audio.ReproducirEfecto("Prueba_efecto.wav")
-                       MotorD.Audio.ReproducirMusica("Prueba_musica.mp3")
-                   End Sub)
+        ' Kept through the cleanup: they play with their files gone.
+        Dim Oido = ConSonidos(Sub()
+                                 MotorD.Audio.ReproducirEfecto("Prueba_efecto.wav")
+                                 MotorD.Audio.ReproducirMusica("Prueba_musica.mp3")
+                             End Sub)
+        Assert.Equal({"sound: /Application/Sonido/Prueba_efecto.wav", "music: /Application/Sonido/Prueba_musica.mp3"},
+                     Oido.Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries))
 
         MotorD.HacerLimpieza()
         Assert.Throws(Of IO.FileNotFoundException)(Sub() MotorD.Audio.ReproducirEfecto("Prueba_efecto.wav"))

@@ -27,6 +27,23 @@ Public Class GeometriaTests
     End Sub
 
     <Fact>
+    Public Sub DivisionEspacialRecortaALaRejillaLoQueSalePorLaIzquierdaYArriba()
+        EngineLimpio()
+        Dim Rejilla As New DivisionEspacial(10, 10, 100)
+        Dim Fuera As New MotorD.SpriteC("fuera", "logo.png", -150, 450, 20, 20, 1)
+        Dim Borde As New MotorD.SpriteC("borde", "logo.png", 950, 350, 20, 20, 1)
+        Dim Esquina As New MotorD.SpriteC("esquina", "logo.png", -150, -150, 200, 200, 1)
+        Dim Dentro As New MotorD.SpriteC("dentro", "logo.png", 20, 20, 20, 20, 1)
+        For Each S In {Fuera, Borde, Esquina, Dentro}
+            Rejilla.PonerSprite(S)
+        Next
+        Rejilla.Actualizar()
+        ' Fuera is in no cell: not in the last column's cell of the row above.
+        Assert.Equal({Borde}, Rejilla.ObtenerObjetosCercanos(Borde))
+        Assert.Equal({Esquina, Dentro}, Rejilla.ObtenerObjetosCercanos(Dentro))
+    End Sub
+
+    <Fact>
     Public Sub RectanguloFContieneSemiabiertoSeCortaEstrictoYCombina()
         Dim R As New MotorD.RectanguloF(0, 0, 10, 10)
         Assert.True(R.Contains(0, 0))

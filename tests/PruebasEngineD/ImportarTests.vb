@@ -68,6 +68,8 @@ Public Class ImportarTests
         MotorD.EscenaActual.EscenaHayQueCambiar = False
 
         ' c's action 1 started its action 2 by String and Int32; e kept no action and the import went on.
+        ' The first frame after a scene is set runs with no time.
+        Fotograma()
         Fotograma()
         Assert.True(MotorD.Sprites("c")(0).Rotacion > 0)
         Assert.Equal(0, MotorD.Sprites("e")(0).Rotacion)
