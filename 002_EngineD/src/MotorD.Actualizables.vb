@@ -62,7 +62,7 @@ Partial Public Class MotorD
         Public Shared Sub TipoComprobarColisionConTipo(Tipo1 As String, Tipo2 As String, ByRef Objeto1 As ActualizableC, ByRef Objeto2 As ActualizableC)
             For I As Integer = 1 To TiposTotalActualizables(Tipo1)
                 If TiposLista(Tipo1).ContainsKey(I) Then
-                    For J As Integer = 1 To TiposTotalActualizables(Tipo2)
+                    For J As Integer = If(Tipo1 = Tipo2, I + 1, 1) To TiposTotalActualizables(Tipo2)
                         If TiposLista(Tipo2).ContainsKey(J) Then
                             If TiposLista(Tipo1)(I).Sprite.Rectangulo.IntersectsWith(TiposLista(Tipo2)(J).Sprite.Rectangulo) Then
                                 Objeto1 = TiposLista(Tipo1)(I)
@@ -83,7 +83,7 @@ Partial Public Class MotorD
             Lista2 = New List(Of ActualizableC)
             For I As Integer = 1 To TiposTotalActualizables(Tipo1)
                 If TiposLista(Tipo1).ContainsKey(I) Then
-                    For J As Integer = 1 To TiposTotalActualizables(Tipo2)
+                    For J As Integer = If(Tipo1 = Tipo2, I + 1, 1) To TiposTotalActualizables(Tipo2)
                         If TiposLista(Tipo2).ContainsKey(J) Then
                             If TiposLista(Tipo1)(I).Sprite.Rectangulo.IntersectsWith(TiposLista(Tipo2)(J).Sprite.Rectangulo) Then
                                 Lista1.Add(TiposLista(Tipo1)(I))
@@ -184,7 +184,7 @@ Partial Public Class MotorD
 
         ''' <summary>
         ''' An actualizable owns its sprite and object, so destroying it destroys them too. Its
-        ''' IDs go back to the free queues.
+        ''' IDs go back to the free queues while they are still its own.
         ''' </summary>
         Public Shared Sub DestruirActualizable(ByVal Actualizable As ActualizableC)
             If Not Actualizable.Sprite Is Nothing Then
@@ -197,7 +197,7 @@ Partial Public Class MotorD
             End If
 
             If Actualizable.ActualizableID > 0 Then
-                If Lista.ContainsKey(Actualizable.ActualizableID) Then
+                If Lista.ContainsKey(Actualizable.ActualizableID) AndAlso Lista(Actualizable.ActualizableID) Is Actualizable Then
                     Lista.Item(Actualizable.ActualizableID) = Nothing
                     Lista.Remove(Actualizable.ActualizableID)
                     ListaDisponibles.Enqueue(Actualizable.ActualizableID)
@@ -205,7 +205,7 @@ Partial Public Class MotorD
             End If
             If Actualizable.TipoActualizableID > 0 Then
                 If TiposLista.ContainsKey(Actualizable.TipoClase) Then
-                    If TiposLista.Item(Actualizable.TipoClase).ContainsKey(Actualizable.TipoActualizableID) Then
+                    If TiposLista.Item(Actualizable.TipoClase).ContainsKey(Actualizable.TipoActualizableID) AndAlso TiposLista.Item(Actualizable.TipoClase).Item(Actualizable.TipoActualizableID) Is Actualizable Then
                         TiposLista.Item(Actualizable.TipoClase).Item(Actualizable.TipoActualizableID) = Nothing
                         TiposLista.Item(Actualizable.TipoClase).Remove(Actualizable.TipoActualizableID)
                         TiposListaDisponibles(Actualizable.TipoClase).Enqueue(Actualizable.TipoActualizableID)

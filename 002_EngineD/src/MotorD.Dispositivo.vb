@@ -65,7 +65,7 @@ Partial Public Class MotorD
         Public Shared Sub TipoComprobarColisionConTipo(Tipo1 As String, Tipo2 As String, ByRef Objeto1 As EncapsuladoC, ByRef Objeto2 As EncapsuladoC)
             For I As Integer = 1 To TiposTotalEncapsulados(Tipo1)
                 If TiposLista(Tipo1).ContainsKey(I) Then
-                    For J As Integer = 1 To TiposTotalEncapsulados(Tipo2)
+                    For J As Integer = If(Tipo1 = Tipo2, I + 1, 1) To TiposTotalEncapsulados(Tipo2)
                         If TiposLista(Tipo2).ContainsKey(J) Then
                             If TiposLista(Tipo1)(I).Sprite.Rectangulo.IntersectsWith(TiposLista(Tipo2)(J).Sprite.Rectangulo) Then
                                 Objeto1 = TiposLista(Tipo1)(I)
@@ -86,7 +86,7 @@ Partial Public Class MotorD
             Lista2 = New List(Of EncapsuladoC)
             For I As Integer = 1 To TiposTotalEncapsulados(Tipo1)
                 If TiposLista(Tipo1).ContainsKey(I) Then
-                    For J As Integer = 1 To TiposTotalEncapsulados(Tipo2)
+                    For J As Integer = If(Tipo1 = Tipo2, I + 1, 1) To TiposTotalEncapsulados(Tipo2)
                         If TiposLista(Tipo2).ContainsKey(J) Then
                             If TiposLista(Tipo1)(I).Sprite.Rectangulo.IntersectsWith(TiposLista(Tipo2)(J).Sprite.Rectangulo) Then
                                 Lista1.Add(TiposLista(Tipo1)(I))
@@ -188,7 +188,7 @@ Partial Public Class MotorD
 
         ''' <summary>
         ''' The encapsulado owns its sprite and object and destroys them along with itself. Its
-        ''' IDs are freed only if they are still registered.
+        ''' IDs are freed only if they are still registered to it.
         ''' </summary>
         Public Shared Sub DestruirEncapsulado(ByVal Encapsulado As EncapsuladoC)
             If Not Encapsulado.Sprite Is Nothing Then
@@ -201,7 +201,7 @@ Partial Public Class MotorD
             End If
 
             If Encapsulado.EncapsuladoID > 0 Then
-                If Lista.ContainsKey(Encapsulado.EncapsuladoID) Then
+                If Lista.ContainsKey(Encapsulado.EncapsuladoID) AndAlso Lista(Encapsulado.EncapsuladoID) Is Encapsulado Then
                     Lista.Item(Encapsulado.EncapsuladoID) = Nothing
                     Lista.Remove(Encapsulado.EncapsuladoID)
                     ListaDisponibles.Enqueue(Encapsulado.EncapsuladoID)
@@ -210,7 +210,7 @@ Partial Public Class MotorD
             End If
             If Encapsulado.TipoEncapsuladoID > 0 Then
                 If TiposLista.ContainsKey(Encapsulado.TipoClase) Then
-                    If TiposLista.Item(Encapsulado.TipoClase).ContainsKey(Encapsulado.TipoEncapsuladoID) Then
+                    If TiposLista.Item(Encapsulado.TipoClase).ContainsKey(Encapsulado.TipoEncapsuladoID) AndAlso TiposLista.Item(Encapsulado.TipoClase).Item(Encapsulado.TipoEncapsuladoID) Is Encapsulado Then
                         TiposLista.Item(Encapsulado.TipoClase).Item(Encapsulado.TipoEncapsuladoID) = Nothing
                         TiposLista.Item(Encapsulado.TipoClase).Remove(Encapsulado.TipoEncapsuladoID)
                         TiposListaDisponibles(Encapsulado.TipoClase).Enqueue(Encapsulado.TipoEncapsuladoID)

@@ -78,8 +78,7 @@ Partial Public Class MotorD
 
         ''' <summary>
         ''' Builds the sprite, then attaches its actualizable or encapsulado and its actions.
-        ''' Heredado must be present in the file, because Equals is called on it and Nothing
-        ''' throws NullReferenceException.
+        ''' A missing or empty Heredado gives a plain sprite.
         ''' </summary>
         Public Function CrearSprite(Optional ByVal ElActualizable As MotorD.ActualizablesD.ActualizableC = Nothing, Optional ByVal ElEncapsulado As MotorD.EncapsuladosD.EncapsuladoC = Nothing,
                                     Optional LanzarEventoSpriteCreado As Boolean = True) As MotorD.SpriteC
@@ -99,7 +98,7 @@ Partial Public Class MotorD
 
             Dim Sprite As MotorD.SpriteC
 
-            If Me.Heredado.Equals("") Then
+            If Me.Heredado Is Nothing OrElse Me.Heredado.Equals("") Then
                 Sprite = New MotorD.SpriteC(Nombre, ImagenPNG, X, Y, Z, OrdenRenderizado)
             Else
                 ' The class needs a constructor taking (String, String, Single, Single,
@@ -300,6 +299,7 @@ Partial Public Class MotorD
         ''' <summary>
         ''' Converts text values to constructor arguments in Indice order. Empty Int32 and
         ''' Single values become 0, an empty Boolean becomes false, and a failed parse gives 0.
+        ''' Single is read in the invariant culture, whatever the device's culture.
         ''' Any exception for an entry is swallowed and that argument left out, which shifts the
         ''' ones after it. The result is never Nothing.
         ''' </summary>
@@ -321,7 +321,7 @@ Partial Public Class MotorD
                                 ElParametro.Value = "0"
                             End If
                             Dim ValorSingle As Single = 0
-                            Single.TryParse(ElParametro.Value, ValorSingle)
+                            Single.TryParse(ElParametro.Value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, ValorSingle)
                             Resultado.Add(ValorSingle)
                         ElseIf ElParametro.Tipo.Equals("Boolean") Then
                             If ElParametro.Value.Equals("") Then

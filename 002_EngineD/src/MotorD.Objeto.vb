@@ -16,8 +16,8 @@ Partial Public Class MotorD
         Private mIndice As Integer
         Private mVisible As Boolean = True
         ''' <summary>
-        ''' A new render order moves the object from the old draw list to the new one; the same
-        ''' value does nothing.
+        ''' A new render order moves a visible object from the old draw list to the new one; a
+        ''' hidden one joins the new list when shown. The same value does nothing.
         ''' </summary>
         Public Property OrdenRenderizado As Motor2D.OrdenRenderizado
             Get
@@ -25,8 +25,10 @@ Partial Public Class MotorD
             End Get
             Set(value As Motor2D.OrdenRenderizado)
                 If Not mOrdenRenderizado = value Then
-                    MotorD.MotorBase.QuitarObjeto(Me, mOrdenRenderizado)
-                    MotorD.MotorBase.PonerObjeto(Me, value)
+                    If mVisible Then
+                        MotorD.MotorBase.QuitarObjeto(Me, mOrdenRenderizado)
+                        MotorD.MotorBase.PonerObjeto(Me, value)
+                    End If
                     mOrdenRenderizado = value
                 End If
             End Set
@@ -68,7 +70,7 @@ Partial Public Class MotorD
             Set(ByVal value As String)
                 If Not mArchivoModelo.Equals(value) Then
                     mArchivoModelo = value
-                    MyBase.CargarDatos(mArchivoModelo, mIndice)
+                    MyBase.CargarDatos("/Application/Modelos/" & mArchivoModelo, mIndice)
                 End If
             End Set
         End Property
@@ -79,7 +81,7 @@ Partial Public Class MotorD
             Set(ByVal value As Integer)
                 If Not mIndice = value Then
                     mIndice = value
-                    MyBase.CargarDatos(mArchivoModelo, mIndice)
+                    MyBase.CargarDatos("/Application/Modelos/" & mArchivoModelo, mIndice)
                 End If
             End Set
         End Property

@@ -126,7 +126,7 @@ Partial Public Class MotorD
                     mUVAncho = value
                 End If
                 If MotorD.UsarImagenesRetina Then
-                    AsignarUV(mUVX, mUVY, mUVAncho, mUVAlto * 2)
+                    AsignarUV(mUVX, mUVY, mUVAncho, mUVAlto)
                 Else
                     AsignarUV(mUVX, mUVY, mUVAncho, mUVAlto)
                 End If
@@ -147,7 +147,7 @@ Partial Public Class MotorD
                     mUVAlto = value
                 End If
                 If MotorD.UsarImagenesRetina Then
-                    AsignarUV(mUVX, mUVY, mUVAncho * 2, mUVAlto)
+                    AsignarUV(mUVX, mUVY, mUVAncho, mUVAlto)
                 Else
                     AsignarUV(mUVX, mUVY, mUVAncho, mUVAlto)
                 End If

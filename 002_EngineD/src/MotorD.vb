@@ -619,15 +619,12 @@ Public Class MotorD
                 End If
             Else
                 If Not Sprite Is Nothing Then
-                    ' ComportamientosSpritesAcciones(Sprite) itself must exist; a sprite that
-                    ' never had an action with an ID makes this lookup throw
-                    ' KeyNotFoundException.
-                    If ComportamientosSpritesAcciones(Sprite).ContainsKey(AccionID) Then
+                    If ComportamientosSpritesAcciones.ContainsKey(Sprite) AndAlso ComportamientosSpritesAcciones(Sprite).ContainsKey(AccionID) Then
                         ComportamientosSpritesAcciones(Sprite)(AccionID).Activo = False
                     End If
                 Else
                     If Not Objeto Is Nothing Then
-                        If ComportamientosObjetosAcciones(Objeto).ContainsKey(AccionID) Then
+                        If ComportamientosObjetosAcciones.ContainsKey(Objeto) AndAlso ComportamientosObjetosAcciones(Objeto).ContainsKey(AccionID) Then
                             ComportamientosObjetosAcciones(Objeto)(AccionID).Activo = False
                         End If
                     End If
@@ -656,7 +653,7 @@ Public Class MotorD
                 End If
             Else
                 If Not Sprite Is Nothing Then
-                    If ComportamientosSpritesAcciones(Sprite).ContainsKey(AccionID) Then
+                    If ComportamientosSpritesAcciones.ContainsKey(Sprite) AndAlso ComportamientosSpritesAcciones(Sprite).ContainsKey(AccionID) Then
                         If Not ComportamientosSpritesAcciones(Sprite)(AccionID).HaIniciado Then
                             ComportamientosSpritesAcciones(Sprite)(AccionID).HaIniciado = True
                             ComportamientosSpritesAcciones(Sprite)(AccionID).Activo = True
@@ -667,7 +664,7 @@ Public Class MotorD
                     End If
                 Else
                     If Not Objeto Is Nothing Then
-                        If ComportamientosObjetosAcciones(Objeto).ContainsKey(AccionID) Then
+                        If ComportamientosObjetosAcciones.ContainsKey(Objeto) AndAlso ComportamientosObjetosAcciones(Objeto).ContainsKey(AccionID) Then
                             If Not ComportamientosObjetosAcciones(Objeto)(AccionID).HaIniciado Then
                                 ComportamientosObjetosAcciones(Objeto)(AccionID).HaIniciado = True
                                 ComportamientosObjetosAcciones(Objeto)(AccionID).Activo = True
@@ -697,12 +694,12 @@ Public Class MotorD
                 End If
             Else
                 If Not Sprite Is Nothing Then
-                    If ComportamientosSpritesAcciones(Sprite).ContainsKey(AccionID) Then
+                    If ComportamientosSpritesAcciones.ContainsKey(Sprite) AndAlso ComportamientosSpritesAcciones(Sprite).ContainsKey(AccionID) Then
                         ComportamientosSpritesAcciones(Sprite)(AccionID).Terminar()
                     End If
                 Else
                     If Not Objeto Is Nothing Then
-                        If ComportamientosObjetosAcciones(Objeto).ContainsKey(AccionID) Then
+                        If ComportamientosObjetosAcciones.ContainsKey(Objeto) AndAlso ComportamientosObjetosAcciones(Objeto).ContainsKey(AccionID) Then
                             ComportamientosObjetosAcciones(Objeto)(AccionID).Terminar()
                         End If
                     End If
@@ -998,7 +995,7 @@ Public Class MotorD
                 If MotorD.ComportamientosD.ComportamientosTipo.ContainsKey(Nombre) Then
                     MotorD.ComportamientosD.ComportamientosTipo(Nombre).Add(Me)
                 Else
-                    MotorD.ComportamientosD.ComportamientosTipo.Add(Nombre, New List(Of ComportamientoC))
+                    MotorD.ComportamientosD.ComportamientosTipo.Add(Nombre, New List(Of ComportamientoC) From {Me})
                 End If
 
             End Sub
@@ -1208,7 +1205,7 @@ Public Class MotorD
                         If Not ElComportamiento.ParametrosConstructor Is Nothing Then
                             For Each ElParametro In ElComportamiento.ParametrosConstructor.OrderBy(Function(p) p.Indice)
                                 ' An unparsable Int32 becomes 0. Single parses with the
-                                ' current culture and becomes 0 on failure. Boolean is True
+                                ' invariant culture and becomes 0 on failure. Boolean is True
                                 ' only for "true" in any letter case. An unknown Tipo adds no
                                 ' argument, which shifts the ones after it.
                                 If ElParametro.Tipo.Equals("Int32") Then
@@ -1218,7 +1215,7 @@ Public Class MotorD
                                 ElseIf ElParametro.Tipo.Equals("Single") Then
                                     If ElParametro.Value.Equals("") Then ElParametro.Value = "0"
                                     Dim ValorSingle As Single = 0
-                                    Single.TryParse(ElParametro.Value, ValorSingle)
+                                    Single.TryParse(ElParametro.Value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, ValorSingle)
                                     Parametros.Add(ValorSingle)
                                 ElseIf ElParametro.Tipo.Equals("Boolean") Then
                                     If ElParametro.Value.ToLower.Equals("true") Then
@@ -1400,7 +1397,7 @@ Public Class MotorD
             ' An empty name skips the import; Nothing here throws NullReferenceException on
             ' Equals.
             If Not NeedUpdate.Equals("") Then
-                MotorD.EscenaActual.Importar(NeedUpdate, False)
+                MotorD.EscenaActual.Importar(NeedUpdate, MotorD.CSharp)
             End If
             ' Clears the request on the outgoing scene; the new instance has its own flags.
             EscenaHayQueCambiar = False

@@ -41,7 +41,10 @@ namespace GameV
                 Rebote_1_Vel = -Rebote_1_Vel;
                 Rebote_2_Vel = -Rebote_2_Vel;
                 Rebote_3_Vel = -Rebote_3_Vel;
-                Rebote = -Rebote;
+                if (Rebote != -1)
+                {
+                    Rebote = -Rebote;
+                }
             }
         }
 

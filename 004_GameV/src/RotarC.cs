@@ -9,6 +9,7 @@ namespace GameV
     {
         private float mCuanto;
         private float Actual;
+        private float mVelocidad = 2;
         public RotarC() : base()
         {
             mCuanto = 10;
@@ -22,6 +23,7 @@ namespace GameV
         public RotarC(float Cuanto, float Velocidad) : base()
         {
             mCuanto = Cuanto;
+            mVelocidad = Velocidad;
         }
 
 
@@ -33,8 +35,8 @@ namespace GameV
                 return;
             }
 
-            Sprite.Rotacion += 2 * Tiempo;
-            Actual += 2 * Tiempo;
+            Sprite.Rotacion += mVelocidad * Tiempo;
+            Actual += mVelocidad * Tiempo;
         }
 
         public override void Iniciado()

@@ -12,7 +12,7 @@ namespace Motor2D
 		{
 			if (!fuentes.ContainsKey (ArchivoFuente)) {
 				XmlSerializer dcs = new XmlSerializer (typeof(List<InformacionLetra>));
-				FileStream fs = File.OpenRead (ArchivoFuente);
+				using FileStream fs = File.OpenRead (ArchivoFuente);
 
 				var listaLetras = (List<InformacionLetra>)dcs.Deserialize (fs);
 

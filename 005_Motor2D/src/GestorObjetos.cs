@@ -18,7 +18,7 @@ namespace Motor2D
 				buffer = new BuffersObjeto ();
 
 
-				BinaryReader br = new BinaryReader (File.OpenRead (ArchivoObjeto));
+				using BinaryReader br = new BinaryReader (File.OpenRead (ArchivoObjeto));
 
 				string tituloArchivo = br.ReadString ();
 				if (tituloArchivo != "GMDL!=")
@@ -81,7 +81,7 @@ namespace Motor2D
 				buffer = new BuffersObjeto ();
 
 
-				BinaryReader br = new BinaryReader (File.OpenRead (ArchivoObjeto));
+				using BinaryReader br = new BinaryReader (File.OpenRead (ArchivoObjeto));
 
 				string tituloArchivo = br.ReadString ();
 				if (tituloArchivo != "GMDL!=")

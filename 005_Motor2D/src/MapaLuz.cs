@@ -178,6 +178,7 @@ namespace Motor2D
 		
 		private void GenerarData(Luz[] luces)
 		{
+			data = new byte[ancho * alto * 4];
 			for(int y = 0; y < alto; y++)
 				for(int x = 0; x < ancho; x++)
 					{

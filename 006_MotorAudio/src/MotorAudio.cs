@@ -110,6 +110,7 @@ namespace MotorAudio
             }
 
             musicaActual = musicas[Archivo].CreatePlayer();
+            musicaActual.Loop = true;
             musicaActual.Volume = Volumen;
             musicaActual.Play();
         }

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.Reflection;
 using Motor2D;
 using Sce.PlayStation.Core.Graphics;
@@ -25,21 +26,26 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void ElMapaDeLucesSumaLasLucesHastaElMaximo()
+		public void ElMapaDeLucesSumaLasLucesHastaElMaximoYSeVuelveACalcular()
 		{
 			var luz = new Luz { FactorDistancia = 8000 };
 			luz.Color.AsignarRGBAf(1, 1, 1, 1);
 			// The map's pixels as CalcularMapa computes them, before they go to the texture.
-			byte[] Pixeles(params Luz[] luces)
+			MapaLuz Nuevo() => new MapaLuz(1, 1, 1, 1, 0, 0, 1, 0, 1, ModoRepeticion.Borde);
+			byte[] Pixeles(MapaLuz mapa, params Luz[] luces)
 			{
-				var mapa = new MapaLuz(1, 1, 1, 1, 0, 0, 1, 0, 1, ModoRepeticion.Borde);
 				typeof(MapaLuz).GetMethod("GenerarData", BindingFlags.NonPublic | BindingFlags.Instance, new[] { typeof(Luz[]) }).Invoke(mapa, new object[] { luces });
 				return (byte[])typeof(MapaLuz).GetField("data", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(mapa);
 			}
 
 			// One light gives 200 at the pixel; two give 400, held at 255.
-			Assert.Equal(new byte[] { 200, 200, 200, 0 }, Pixeles(luz));
-			Assert.Equal(new byte[] { 255, 255, 255, 0 }, Pixeles(luz, luz));
+			Assert.Equal(new byte[] { 200, 200, 200, 0 }, Pixeles(Nuevo(), luz));
+			Assert.Equal(new byte[] { 255, 255, 255, 0 }, Pixeles(Nuevo(), luz, luz));
+
+			// Worked out again once the first result went to its texture, it starts from a dark map.
+			var mapa = Nuevo();
+			mapa.CalcularMapa(new List<Luz> { luz, luz });
+			Assert.Equal(new byte[] { 200, 200, 200, 0 }, Pixeles(mapa, luz));
 		}
 	}
 }

@@ -113,6 +113,12 @@ Public Class AccionesTests
         S.AccionTerminar(5)
         S.AccionTerminar(5)
         Assert.Equal({"A-", "B+", "B-"}, PasoPrueba.Registro)
+
+        ' The action is over and gone: its ID reaches nothing, and fails nothing.
+        S.AccionPausar(5)
+        S.AccionResumir(5)
+        S.AccionTerminar(5)
+        Assert.Equal({"A-", "B+", "B-"}, PasoPrueba.Registro)
     End Sub
 
     <Fact>

@@ -47,6 +47,26 @@ Public Class ActualizablesTests
     End Sub
 
     <Fact>
+    Public Sub DestruirOtraVezNoQuitaALaInstanciaQueTomoSusIDs()
+        EngineLimpio()
+        PasoPrueba.Registro.Clear()
+        Dim A = ConSprite(New ActualizablePrueba, "a", 0, 0)
+        A.Destruir()
+        ConSprite(New ActualizablePrueba, "b", 0, 0)
+        A.Destruir()
+        ConSprite(New ActualizablePrueba, "c", 0, 0)
+        Fotograma()
+        Assert.Equal({"b", "c"}, PasoPrueba.Registro)
+
+        Dim E As New EncapsuladoPrueba
+        E.Destruir()
+        Dim F As New EncapsuladoPrueba
+        E.Destruir()
+        Dim G As New EncapsuladoPrueba
+        Assert.Equal(2, MotorD.EncapsuladosD.TipoTotal("EncapsuladoPrueba"))
+    End Sub
+
+    <Fact>
     Public Sub ElToqueLlegaATodoTocableBajoElPuntoYConToqueSuperiorSoloAlDeArriba()
         EngineLimpio()
         ConSprite(New ActualizablePrueba With {.Tocable = True}, "a", 100, 100, Z:=2)

@@ -55,4 +55,29 @@ Public Class EscenaLucesTests
             RemoveHandler MotorD.MotorBase.NuevoFotograma, Manejador
         End Try
     End Sub
+
+    <Fact>
+    Public Sub UnObjetoCargaOtroModeloDeSuCarpetaYOcultoNoVuelveAlDibujoAlCambiarDeOrden()
+        EngineLimpio()
+        IO.Directory.CreateDirectory("/Application/Modelos")
+        EscribirModelo("/Application/Modelos/Prueba_Triangulo.gmdl")
+        EscribirModelo("/Application/Modelos/Prueba_Otro.gmdl")
+        Dim O As MotorD.ObjetoC
+        Try
+            O = New MotorD.ObjetoC("o", "Prueba_Triangulo.gmdl", "logo.png")
+            O.ArchivoModelo = "Prueba_Otro.gmdl"
+        Finally
+            IO.File.Delete("/Application/Modelos/Prueba_Triangulo.gmdl")
+            IO.File.Delete("/Application/Modelos/Prueba_Otro.gmdl")
+        End Try
+
+        Dim Lista = Function(Nombre As String) CType(GetType(Motor2D.Motor).GetField(Nombre, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MotorD.MotorBase), List(Of Motor2D.Objeto))
+        O.Visible = False
+        O.OrdenRenderizado = Motor2D.OrdenRenderizado.Segundo
+        Assert.DoesNotContain(O, Lista("objetosPrimero"))
+        Assert.DoesNotContain(O, Lista("objetosSegundo"))
+        O.Visible = True
+        Assert.Equal({O}, Lista("objetosSegundo"))
+        Assert.DoesNotContain(O, Lista("objetosPrimero"))
+    End Sub
 End Class

@@ -39,13 +39,15 @@ Public Class ImportarTests
                         Parametros({"Single=2", "Single=0"}) & "</ActualizableParametrosConstructor>") &
                  Sprite("b", True, 200, "<Encapsulado>EncapsuladoTestC</Encapsulado><EncapsuladoParametrosConstructor>" &
                         Parametros({"Single=1"}) & "</EncapsuladoParametrosConstructor>") &
-                 Sprite("d", False, 300))
+                 Sprite("d", False, 300) &
+                 Sprite("f", True, 400).Replace("<Heredado></Heredado>", ""))
 
         Dim A = MotorD.Sprites("a")(0)
         Assert.IsType(Of GameV.ActualizablePruebaC)(A.Actualizable)
         Assert.Same(A, A.Actualizable.Sprite)
         Assert.IsType(Of GameV.EncapsuladoTestC)(MotorD.Sprites("b")(0).Encapsulado)
         Assert.False(MotorD.Sprites.ContainsKey("d"))
+        Assert.Equal(400, MotorD.Sprites("f")(0).X)
         Fotograma()
         Assert.Equal(98, A.X)
 
@@ -73,5 +75,19 @@ Public Class ImportarTests
         Fotograma()
         Assert.True(MotorD.Sprites("c")(0).Rotacion > 0)
         Assert.Equal(0, MotorD.Sprites("e")(0).Rotacion)
+    End Sub
+
+    <Fact>
+    Public Sub LosDecimalesDelArchivoSeLeenIgualEnCualquierCultura()
+        EngineLimpio()
+        Dim Cultura = Globalization.CultureInfo.CurrentCulture
+        Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("es-ES")
+        Try
+            Importar(Sprite("s", True, 0, "<Acciones>" & Accion(1, False, "Crear_Estrellas_C", "Int32=1", "Int32=2", "Single=1.5") & "</Acciones>"),
+                     Accion(2, False, "Crear_Estrellas_C", "Int32=1", "Int32=2", "Single=0.25"))
+        Finally
+            Globalization.CultureInfo.CurrentCulture = Cultura
+        End Try
+        Assert.Equal({0.25F, 1.5F}, MotorD.ComportamientosD.Comportamientos.Values.OfType(Of GameV.Crear_Estrellas_C).Select(Function(C) C.Frecuencia).OrderBy(Function(F) F))
     End Sub
 End Class
