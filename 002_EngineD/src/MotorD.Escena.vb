@@ -78,7 +78,7 @@ Partial Public Class MotorD
 
         ''' <summary>
         ''' Builds the sprite, then attaches its actualizable or encapsulado and its actions.
-        ''' A missing or empty Heredado gives a plain sprite.
+        ''' A missing or empty Heredado, or one that names no class of the game, gives a plain sprite.
         ''' </summary>
         Public Function CrearSprite(Optional ByVal ElActualizable As MotorD.ActualizablesD.ActualizableC = Nothing, Optional ByVal ElEncapsulado As MotorD.EncapsuladosD.EncapsuladoC = Nothing,
                                     Optional LanzarEventoSpriteCreado As Boolean = True) As MotorD.SpriteC
@@ -103,9 +103,10 @@ Partial Public Class MotorD
             Else
                 ' The class needs a constructor taking (String, String, Single, Single,
                 ' Single, OrdenRenderizado). An unknown class name returns Nothing, and the
-                ' size assignment below then throws NullReferenceException.
+                ' sprite is then a plain one, as an unknown actualizable or action is left out.
                 Sprite = CrearSpriteHeredado(Me.Heredado, Nombre, ImagenPNG, X, Y, Z, OrdenRenderizado)
             End If
+            If Sprite Is Nothing Then Sprite = New MotorD.SpriteC(Nombre, ImagenPNG, X, Y, Z, OrdenRenderizado)
 
             ' This overrides the size the texture set in the constructor; AltoReal and
             ' AnchoReal keep the texture size.
@@ -300,8 +301,8 @@ Partial Public Class MotorD
         ''' Converts text values to constructor arguments in Indice order. Empty Int32 and
         ''' Single values become 0, an empty Boolean becomes false, and a failed parse gives 0.
         ''' Single is read in the invariant culture, whatever the device's culture.
-        ''' Any exception for an entry is swallowed and that argument left out, which shifts the
-        ''' ones after it. The result is never Nothing.
+        ''' An entry whose Tipo or Value is missing passes Nothing in its place, so the ones after
+        ''' it keep theirs; a numeric or Boolean parameter then takes 0 or false. The result is never Nothing.
         ''' </summary>
         Private Function ExtraerParametros(ParametrosConstructor As MotorD.ParametroInfoC()) As List(Of Object)
 
@@ -336,6 +337,7 @@ Partial Public Class MotorD
                             Resultado.Add(ElParametro.Value)
                         End If
                     Catch
+                        Resultado.Add(Nothing)
                     End Try
 
                 Next

@@ -20,8 +20,8 @@ namespace GameV
             {
                 foreach (SpriteC Imagen_S in Lista)
                 {
-                    Imagen_S.Ancho -= 0.1f;
-                    Imagen_S.Alto -= 0.1f;
+                    Imagen_S.Ancho = System.Math.Max(0, Imagen_S.Ancho - 6 * Tiempo);
+                    Imagen_S.Alto = System.Math.Max(0, Imagen_S.Alto - 6 * Tiempo);
                 }
             }
         }

@@ -20,7 +20,7 @@ namespace Motor2D
 			};
 			ShaderTextura = new Shader(archivo,atributos, new string[]{"WorldViewProj","ColorTexture","TexelOffset"});
 			ShaderLightMap = new Shader(@"/Application/shaders/LightMapShader.cgx",atributos, new string[]{"WorldViewProj","ColorTexture","TexelOffset","LightMap","LightMapSize","LightMapDisplacement","Power","Bias"});
-			ShaderObjeto = new Shader(@"/Application/shaders/ObjectShader.cgx",new string[]{"a_Position","a_TexCoord","a_Normal"}, new string[]{"WorldViewProj","World","WorldInverseTranspose","ViewInverse","LightPosition","LightColor","AmbientColor","SpecExpon","Ks","ColorTexture"});
+			ShaderObjeto = new Shader(@"/Application/shaders/ObjectShader.cgx",new string[]{"a_Position","a_TexCoord","a_Normal"}, new string[]{"WorldViewProj","World","WorldInverseTranspose","ViewInverse","LightPosition","LightColor","AmbientColor","SpecExpon","Ks","ColorTexture","DiffuseColor"});
 			ShaderMascara = new Shader(@"/Application/shaders/MaskShader.cgx",new string[]{"a_Position","a_TexCoord","a_TexCoordMask","a_Color"}, new string[]{"WorldViewProj","ColorTexture","mask","TexelOffset"});
 
 		}

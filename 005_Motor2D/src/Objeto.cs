@@ -96,6 +96,7 @@ namespace Motor2D
 			shader.SetUniformValue (ContenedorShaders.ShaderObjeto.Uniformes ["AmbientColor"], ref ambiental);
 			shader.SetUniformValue (ContenedorShaders.ShaderObjeto.Uniformes ["SpecExpon"], pulido);
 			shader.SetUniformValue (ContenedorShaders.ShaderObjeto.Uniformes ["Ks"], potenciaEspecular);
+			shader.SetUniformValue (ContenedorShaders.ShaderObjeto.Uniformes ["DiffuseColor"], ref ColorDifuso);
 
 			MotorRender.Graphics.Enable (EnableMode.DepthTest);
 			MotorRender.Graphics.SetCullFace (CullFaceMode.Back, CullFaceDirection.Cw);

@@ -103,6 +103,7 @@ namespace Sce.PlayStation.Core.Graphics
 		public void SetUniformValue(int index, float value) { }
 		public void SetUniformValue(int index, ref Vector2 value) { }
 		public void SetUniformValue(int index, ref Vector3 value) { }
+		public void SetUniformValue(int index, ref Vector4 value) { }
 		public void SetUniformValue(int index, ref Matrix4 value) { }
 	}
 
