@@ -28,31 +28,31 @@ namespace GameV
                 Variables.Signo = Valor;
                 if (Valor == 1)
                 {
-                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = true;
-                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = false;
+                    Sprites["signo_mas"][0].Visible = true;
+                    Sprites["signo_menos"][0].Visible = false;
+                    Sprites["signo_mult"][0].Visible = false;
+                    Sprites["signo_div"][0].Visible = false;
                 }
                 else if (Valor == 2)
                 {
-                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = true;
-                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = false;
+                    Sprites["signo_mas"][0].Visible = false;
+                    Sprites["signo_menos"][0].Visible = true;
+                    Sprites["signo_mult"][0].Visible = false;
+                    Sprites["signo_div"][0].Visible = false;
                 }
                 else if (Valor == 3)
                 {
-                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = true;
-                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = false;
+                    Sprites["signo_mas"][0].Visible = false;
+                    Sprites["signo_menos"][0].Visible = false;
+                    Sprites["signo_mult"][0].Visible = true;
+                    Sprites["signo_div"][0].Visible = false;
                 }
                 else if (Valor == 4)
                 {
-                    ((Motor2D.Sprite)Sprites["signo_mas"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_menos"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_mult"][0]).Visible = false;
-                    ((Motor2D.Sprite)Sprites["signo_div"][0]).Visible = true;
+                    Sprites["signo_mas"][0].Visible = false;
+                    Sprites["signo_menos"][0].Visible = false;
+                    Sprites["signo_mult"][0].Visible = false;
+                    Sprites["signo_div"][0].Visible = true;
                 }
             }
             Terminar();

@@ -217,8 +217,7 @@ namespace GameV
             Incremento_V_Y = MotorD.Rnd.Next(900, 1800);
 
             //Para erigir la estrella a derecha o izquierda
-            int Boolean_Orientacion = MotorD.Rnd.Next(0, 2);
-            if (Boolean_Orientacion == 0)
+            if (MotorD.Rnd.Next(0, 2) == 0)
             {
                 Velocidad_X = -Velocidad_X;
             }            
@@ -234,7 +233,7 @@ namespace GameV
 
             Velocidad_Y -= Incremento_V_Y * MotorD.Tiempo;
 
-            if (Sprite.Y > 768)
+            if (Sprite.Y > MotorD.AltoJuego)
             {
                 Destruir();
             }
@@ -245,7 +244,7 @@ namespace GameV
     public class Estrella_Lluvia_Multi_C : ActualizableC
     {
         private int Num_Lluvias;
-        private int Contador_LLuvias;
+        private int Contador_Lluvias;
         private float Intervalo;
         private float Contador_Tiempo;
         private int Tamaño_Lluvias;
@@ -273,8 +272,8 @@ namespace GameV
                     Funciones.Estrellas_Lluvia(Tamaño_Lluvias);
                     MotorD.Audio.ReproducirEfecto("pop_mini.wav");
 
-                    Contador_LLuvias++;
-                    if (Contador_LLuvias >= Num_Lluvias)
+                    Contador_Lluvias++;
+                    if (Contador_Lluvias >= Num_Lluvias)
                     {
                         Destruir();
                     }
@@ -287,8 +286,8 @@ namespace GameV
                     Funciones.Estrellas_Lluvia(Tamaño_Lluvias);
                     MotorD.Audio.ReproducirEfecto("pop_mini.wav");
 
-                    Contador_LLuvias++;
-                    if (Contador_LLuvias >= Num_Lluvias)
+                    Contador_Lluvias++;
+                    if (Contador_Lluvias >= Num_Lluvias)
                     {
                         Destruir();
                     }

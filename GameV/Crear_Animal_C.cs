@@ -25,7 +25,7 @@ namespace GameV
             if (!Variables.Panel_Activo && !Variables.Exit_Activo)
             {
                 Funciones.Sonido_Push();
-                Animal_C E = new Animal_C(Numero);
+                new Animal_C(Numero);
                 Funciones.Bonus_Restar();
             }
             Terminar();

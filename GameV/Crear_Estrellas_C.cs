@@ -27,10 +27,10 @@ namespace GameV
 			
 			if (Contador >= Frecuencia)
 			{
-				Estrella_Saltarina_C SK_1 = new Estrella_Saltarina_C(X, Y);
-                Estrella_Saltarina_C SK_2 = new Estrella_Saltarina_C(X, Y);
-                Estrella_Saltarina_C SK_3 = new Estrella_Saltarina_C(X, Y);
-                Estrella_Saltarina_C SK_4 = new Estrella_Saltarina_C(X, Y);
+				new Estrella_Saltarina_C(X, Y);
+                new Estrella_Saltarina_C(X, Y);
+                new Estrella_Saltarina_C(X, Y);
+                new Estrella_Saltarina_C(X, Y);
 				Contador = 0;
             }
 		}

@@ -35,7 +35,7 @@ namespace GameV
 
                 if (Contador_Tiempo == 9 && !Aviso_Tiempo)
                 {
-                    OH_OH_C a = new OH_OH_C(545, 80);
+                    new OH_OH_C(545, 80);
                     Aviso_Tiempo = true;
                 }
 
@@ -56,14 +56,14 @@ namespace GameV
 
         public static void Sumar_Tiempo(int Segundos = 1)
         {
-            float a = (float ) Math.Ceiling((double)Segundos / 2);
-            if (a > 0)
+            float Segundos_Sumados = (float ) Math.Ceiling((double)Segundos / 2);
+            if (Segundos_Sumados > 0)
             {
-                Bonus_Num_C k = new Bonus_Num_C((int)Math.Round(a), false);
+                new Bonus_Num_C((int)Math.Round(Segundos_Sumados), false);
             }
 
-            Variables.Time += a;
-            Contador_Tiempo += a;
+            Variables.Time += Segundos_Sumados;
+            Contador_Tiempo += Segundos_Sumados;
             
             Funciones.Tiempo_Calcular();
         }

@@ -30,7 +30,7 @@ namespace GameV
             Sprites["Record"][0].Visible = false;
 
             Funciones.num_1_num_2(true);
-            Timer_Activar_Animales_C a = new Timer_Activar_Animales_C(0.1f);
+            new Timer_Activar_Animales_C(0.1f);
             Funciones.Bonus_Iniciar_Valor();
             Funciones.Bonus_Iniciar_Burbujas();
             Funciones.Musica_Destruir_Sprites();

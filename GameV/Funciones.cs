@@ -31,19 +31,19 @@ namespace GameV
 
 		public static void Crear_Estrellas_Giratorias()
 		{
-			Estrella_Giratoria_C E1 = new Estrella_Giratoria_C(720, Estrella_Giratoria_C.Limite_U, 1);
-			Estrella_Giratoria_C E2 = new Estrella_Giratoria_C(799, Estrella_Giratoria_C.Limite_U, 1);
-			Estrella_Giratoria_C E3 = new Estrella_Giratoria_C(878, Estrella_Giratoria_C.Limite_U, 1);
-			Estrella_Giratoria_C E4 = new Estrella_Giratoria_C(957, Estrella_Giratoria_C.Limite_U, 1);
+			new Estrella_Giratoria_C(720, Estrella_Giratoria_C.Limite_U, 1);
+			new Estrella_Giratoria_C(799, Estrella_Giratoria_C.Limite_U, 1);
+			new Estrella_Giratoria_C(878, Estrella_Giratoria_C.Limite_U, 1);
+			new Estrella_Giratoria_C(957, Estrella_Giratoria_C.Limite_U, 1);
 			
-			Estrella_Giratoria_C E5 = new Estrella_Giratoria_C(Estrella_Giratoria_C.Limite_R, 56f, 2);
+			new Estrella_Giratoria_C(Estrella_Giratoria_C.Limite_R, 56f, 2);
 			
-			Estrella_Giratoria_C E6 = new Estrella_Giratoria_C(939, Estrella_Giratoria_C.Limite_D, 3);
-			Estrella_Giratoria_C E7 = new Estrella_Giratoria_C(860, Estrella_Giratoria_C.Limite_D, 3);
-			Estrella_Giratoria_C E8 = new Estrella_Giratoria_C(781, Estrella_Giratoria_C.Limite_D, 3);
-			Estrella_Giratoria_C E9 = new Estrella_Giratoria_C(702, Estrella_Giratoria_C.Limite_D, 3);
+			new Estrella_Giratoria_C(939, Estrella_Giratoria_C.Limite_D, 3);
+			new Estrella_Giratoria_C(860, Estrella_Giratoria_C.Limite_D, 3);
+			new Estrella_Giratoria_C(781, Estrella_Giratoria_C.Limite_D, 3);
+			new Estrella_Giratoria_C(702, Estrella_Giratoria_C.Limite_D, 3);
 			
-			Estrella_Giratoria_C EA = new Estrella_Giratoria_C(Estrella_Giratoria_C.Limite_L, 41f, 4);
+			new Estrella_Giratoria_C(Estrella_Giratoria_C.Limite_L, 41f, 4);
 
 		}
 
@@ -220,12 +220,12 @@ namespace GameV
 				Sprites["num_2"][0].X = 733f;
 			}
 			
-			Burbuja_C Burbuja_1 = new Burbuja_C(743, 58, true);
-			Burbuja_C Burbuja_2 = new Burbuja_C(837, 58, true);
-			Burbuja_C Burbuja_3 = new Burbuja_C(933, 58, true);
-			Burbuja_C Burbuja_4 = new Burbuja_C(743, 234, false);
-			Burbuja_C Burbuja_5 = new Burbuja_C(837, 234, false);
-			Burbuja_C Burbuja_6 = new Burbuja_C(933, 234, false);
+			new Burbuja_C(743, 58, true);
+			new Burbuja_C(837, 58, true);
+			new Burbuja_C(933, 58, true);
+			new Burbuja_C(743, 234, false);
+			new Burbuja_C(837, 234, false);
+			new Burbuja_C(933, 234, false);
 		}
 
 		public static void Alinear_num_1()
@@ -348,15 +348,15 @@ namespace GameV
 
 					if (Variables.Bonus_Activos > 0)
 					{
-						Mini_Burbuja_Secuencia_C Mini_Burbujas_Secuencia_ = new Mini_Burbuja_Secuencia_C(Variables.Bonus_Activos);
+						new Mini_Burbuja_Secuencia_C(Variables.Bonus_Activos);
 					}
 
-					Bonus_Mensaje_C Bonus_Mensaje_500 = new Bonus_Mensaje_C(700, 245, Variables.Bonus_Activos);
+					new Bonus_Mensaje_C(700, 245, Variables.Bonus_Activos);
 					
 					Sumar_Puntos();
 				}
 
-				Burbuja_C Burbujas_Nuevas_ = new Burbuja_C(-1, -1, true);
+				new Burbuja_C(-1, -1, true);
 				
 				return 1;
 			}
@@ -372,7 +372,7 @@ namespace GameV
 		{
 			int Puntos = 10 + (Variables.Bonus_Activos * 5);
 			
-			Bonus_Num_C Bonus_Puntos_ = new Bonus_Num_C(Puntos, true);
+			new Bonus_Num_C(Puntos, true);
 			
 			Variables.Score += Puntos;
 
@@ -520,9 +520,7 @@ namespace GameV
 
 		public static int Record_Array_Indice()
 		{
-			int Indice = (int)Math.Round(((Variables.Nivel - 1) * 6) + ((Vault.Datos.Tiempo_Segundos / 30) - 1));
-			
-			return Indice;
+			return (int)Math.Round(((Variables.Nivel - 1) * 6) + ((Vault.Datos.Tiempo_Segundos / 30) - 1));
 		}
 		
 		
@@ -704,7 +702,7 @@ namespace GameV
 		{
 			if (Variables.Exit_Activo)
 			{
-				Timer_Activar_Animales_C Activar_Animales_ = new Timer_Activar_Animales_C(0.1f);
+				new Timer_Activar_Animales_C(0.1f);
 				
 				Sprites["desactivado"][0].Visible = false;
 				
@@ -720,7 +718,7 @@ namespace GameV
 		{
 			for (int i = 1; i <= Estrellas_Num_; i++)
 			{
-				Estrella_C Estrella_ = new Estrella_C(1f);
+				new Estrella_C(1f);
 			}
 		}
 	}

@@ -20,7 +20,7 @@ namespace GameV
 
         public override void Iniciado()
         {
-            Logo_Inicial_C A = new Logo_Inicial_C();
+            new Logo_Inicial_C();
             Terminar();
         }
 

@@ -24,15 +24,15 @@ namespace GameV{
             if (Tutorial_Variables.Musica_On)
             {
                 Tutorial_Variables.Musica_On = false;
-                ((Motor2D.Sprite)Sprites["tutorial_music_on"][0]).Visible = false;
-                ((Motor2D.Sprite)Sprites["tutorial_music_off"][0]).Visible = true;
+                Sprites["tutorial_music_on"][0].Visible = false;
+                Sprites["tutorial_music_off"][0].Visible = true;
                 EngineD.MotorD.Audio.Detener_Musica();
             }
             else 
             {
                 Tutorial_Variables.Musica_On = true;
-                ((Motor2D.Sprite)Sprites["tutorial_music_on"][0]).Visible = true;
-                ((Motor2D.Sprite)Sprites["tutorial_music_off"][0]).Visible = false;
+                Sprites["tutorial_music_on"][0].Visible = true;
+                Sprites["tutorial_music_off"][0].Visible = false;
                 EngineD.MotorD.Audio.ReproducirMusica("naked_nymphs.mp3");
             }
             Funciones.Sonido_Push();

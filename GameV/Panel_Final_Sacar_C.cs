@@ -21,14 +21,14 @@ namespace GameV
         {
             if (Variables.Exit_Activo)
             {
-                ((Motor2D.Sprite)Sprites["desactivado"][0]).Visible = false;
+                Sprites["desactivado"][0].Visible = false;
                 Sprites["exit"][0].Destruir();
                 Sprites["selector_EXIT"][0].Destruir();
                 Sprites["selector_RESUME"][0].Destruir();
                 Variables.Exit_Activo = false;
             }
             Variables.Panel_Activo = true;
-            ((Motor2D.Sprite)Sprites["desactivado"][0]).Visible = true;
+            Sprites["desactivado"][0].Visible = true;
             SpritesDefinidos["panel_final"].CrearSprite();
             SpritesDefinidos["selector_OK"].CrearSprite();
             if (Variables.Score > Variables.Record)
@@ -36,7 +36,7 @@ namespace GameV
                 Audio.ReproducirEfecto("winner.wav");
                 Variables.Record = Variables.Score;
                 Funciones.Record_Guardar();
-                New_Record_C Nuevo_Record_C = new New_Record_C();
+                new New_Record_C();
                 
             }
             else

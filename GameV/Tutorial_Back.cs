@@ -31,7 +31,7 @@ namespace GameV
 
                 Tutorial_Variables.Pagina_Activa = false;
 
-                Tutorial_Back_C T_B_C = new Tutorial_Back_C(Tutorial_Variables.Pagina_Actual);
+                new Tutorial_Back_C(Tutorial_Variables.Pagina_Actual);
                 Terminar();
             }
         }

@@ -27,7 +27,7 @@ namespace GameV
             }
             else if (Contador >= 0.5 & Imagenes_Creadas)
             {
-                Tutorial_Next_C T_N_C = new Tutorial_Next_C(1);
+                new Tutorial_Next_C(1);
                 Terminar();
             }
         }

@@ -7,8 +7,6 @@ namespace GameV
 {
 	public class Tutorial_Next : ComportamientoC
 	{
-        private static SpriteC Sprite;
-
         public Tutorial_Next()
             : base()
         {
@@ -35,7 +33,7 @@ namespace GameV
 
                 Tutorial_Variables.Pagina_Activa = false;
 
-                Tutorial_Next_C T_N_C = new Tutorial_Next_C(Tutorial_Variables.Pagina_Actual);
+                new Tutorial_Next_C(Tutorial_Variables.Pagina_Actual);
                Terminar();
             }
         }

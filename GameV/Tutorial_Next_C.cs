@@ -42,11 +42,11 @@ namespace GameV
 
                 if (Numero_Pagina < 11 && !Tutorial_Variables.Creacion[Numero_Pagina])
                 {
-                    Tutorial_Crear_Pag_C E = new Tutorial_Crear_Pag_C(Numero_Pagina + 1);
+                    new Tutorial_Crear_Pag_C(Numero_Pagina + 1);
                     Tutorial_Variables.Creacion[Numero_Pagina] = true;
                 }
 
-                Tutorial_Ocultador_C K = new Tutorial_Ocultador_C(Numero_Pagina);
+                new Tutorial_Ocultador_C(Numero_Pagina);
                 Destruir();
             }
 

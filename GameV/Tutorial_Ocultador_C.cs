@@ -9,7 +9,6 @@ namespace GameV
     public class Tutorial_Ocultador_C : ActualizableC
     {
         public int Numero_Pagina;
-        private float Contador;
 
         public Tutorial_Ocultador_C(int Numero_Pagina_ = 2)
             : base()

@@ -58,7 +58,7 @@ namespace GameV
 					Vault.Guardar(Archivo);
 				}
 			}
-			catch (Exception ex)
+			catch (Exception)
 			{
 				if (Vault.Datos == null)
 				{
@@ -88,7 +88,7 @@ namespace GameV
 					Fich.Dispose();
 				}
 			}
-			catch (Exception ex)
+			catch (Exception)
 			{
 			}
 		}
