@@ -164,7 +164,7 @@ namespace Engine
 				}
 
 				// lanzamos la cola de llamadas de las llamadas estáticas
-				MotorD.LanzarColaDeLLamadas();
+				MotorD.LanzarColaDeLlamadas();
 
 
 				//llamamos a el nuevo frame del motor			

@@ -165,29 +165,26 @@ Partial Public Class MotorD
 
                         Dim ElComportamientoObjeto As MotorD.ComportamientosD.ComportamientoC
                         Dim Parametros As List(Of Object) = ExtraerParametros(ElComportamiento.ParametrosConstructor)
-                        Dim EnsambladoNombre As String
-                        Dim ComportamientoObjeto As Type = Nothing
+                        Dim ElComportamientoType As Type = Nothing
                         If MotorD.CSharp Then
 
-                            EnsambladoNombre = "GameC.dll"
                             Dim SharpGame = System.Reflection.Assembly.Load("GameC")
-                            ComportamientoObjeto = SharpGame.GetType("GameC." & ElComportamiento.Nombre, False)
+                            ElComportamientoType = SharpGame.GetType("GameC." & ElComportamiento.Nombre, False)
 
                         Else
-                            EnsambladoNombre = "GameV.dll"
                             Dim VBGame = System.Reflection.Assembly.Load("GameV")
-                            ComportamientoObjeto = VBGame.GetType("GameV." & ElComportamiento.Nombre, False)
+                            ElComportamientoType = VBGame.GetType("GameV." & ElComportamiento.Nombre, False)
                         End If
                         ' An unknown behaviour class ends creation here: the sprite is
                         ' returned, and neither this action nor any later one is added.
-                        If ComportamientoObjeto Is Nothing Then Return Sprite
+                        If ElComportamientoType Is Nothing Then Return Sprite
                         If Parametros Is Nothing Then
-                            ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto)
+                            ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType)
                         Else
                             If Parametros.Count = 0 Then
-                                ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto)
+                                ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType)
                             Else
-                                ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto, Parametros.ToArray)
+                                ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType, Parametros.ToArray)
                             End If
                         End If
 
@@ -258,30 +255,27 @@ Partial Public Class MotorD
 
                         Dim ElComportamientoObjeto As MotorD.ComportamientosD.ComportamientoC
                         Dim Parametros As List(Of Object) = ExtraerParametros(ElComportamiento.ParametrosConstructor)
-                        Dim EnsambladoNombre As String
-                        Dim ComportamientoObjeto As Type
+                        Dim ElComportamientoType As Type
                         If MotorD.CSharp Then
 
-                            EnsambladoNombre = "GameC.dll"
                             Dim SharpGame = System.Reflection.Assembly.Load("GameC")
-                            ComportamientoObjeto = SharpGame.GetType("GameC." & ElComportamiento.Nombre, False)
+                            ElComportamientoType = SharpGame.GetType("GameC." & ElComportamiento.Nombre, False)
 
                         Else
-                            EnsambladoNombre = "GameV.dll"
                             Dim VBGame = System.Reflection.Assembly.Load("GameV")
-                            ComportamientoObjeto = VBGame.GetType("GameV." & ElComportamiento.Nombre, False)
+                            ElComportamientoType = VBGame.GetType("GameV." & ElComportamiento.Nombre, False)
 
                         End If
                         ' As with sprites, an unknown behaviour class returns the object
                         ' without this action or any later one.
-                        If ComportamientoObjeto Is Nothing Then Return Objeto
+                        If ElComportamientoType Is Nothing Then Return Objeto
                         If Parametros Is Nothing Then
-                            ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto)
+                            ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType)
                         Else
                             If Parametros.Count = 0 Then
-                                ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto)
+                                ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType)
                             Else
-                                ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto, Parametros.ToArray)
+                                ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType, Parametros.ToArray)
                             End If
 
                         End If
@@ -350,14 +344,11 @@ Partial Public Class MotorD
         ''' array, which selects the parameterless constructor.
         ''' </summary>
         Private Function ActualizableInterno(Optional ParametrosConstructor As ParametroInfoC() = Nothing) As MotorD.ActualizablesD.ActualizableC
-            Dim EnsambladoNombre As String
             Dim ElActualizableType As Type
             If MotorD.CSharp Then
-                EnsambladoNombre = "GameC.dll"
                 Dim SharpGame = System.Reflection.Assembly.Load("GameC")
                 ElActualizableType = SharpGame.GetType("GameC." & Actualizable, False)
             Else
-                EnsambladoNombre = "GameV.dll"
                 Dim VBGame = System.Reflection.Assembly.Load("GameV")
                 ElActualizableType = VBGame.GetType("GameV." & Actualizable, False)
             End If
@@ -376,17 +367,14 @@ Partial Public Class MotorD
         ''' <summary>
         ''' The reflection lookup follows MotorD.CSharp, like the other lookups here.
         ''' </summary>
-        Public Shared Function CrearSpriteHeredado(Heredado As String, _Nombre As String, ArchivoTextura As String, _X As Single, _Y As Single, Optional Capa As Single = 1, Optional OrdenRenderizado As Motor2D.OrdenRenderizado = 1) As MotorD.SpriteC
-            Dim EnsambladoNombre As String
+        Public Shared Function CrearSpriteHeredado(Heredado As String, _Nombre As String, ArchivoTextura As String, _X As Single, _Y As Single, Optional Capa As Single = 1, Optional OrdenRenderizado As Motor2D.OrdenRenderizado = Motor2D.OrdenRenderizado.Segundo) As MotorD.SpriteC
             Dim ElSpriteType As Type
 
             If MotorD.CSharp Then
 
-                EnsambladoNombre = "GameC.dll"
                 Dim SharpGame = System.Reflection.Assembly.Load("GameC")
                 ElSpriteType = SharpGame.GetType("GameC." & Heredado, False)
             Else
-                EnsambladoNombre = "GameV.dll"
                 Dim VBGame = System.Reflection.Assembly.Load("GameV")
                 ElSpriteType = VBGame.GetType("GameV." & Heredado, False)
 
@@ -396,9 +384,8 @@ Partial Public Class MotorD
 
             ' The arguments are passed in their declared types, so the constructor must take
             ' exactly these types; otherwise CreateInstance throws MissingMethodException.
-            Dim ElSpriteObjeto = Activator.CreateInstance(ElSpriteType, _Nombre, ArchivoTextura, _X, _Y, Capa, OrdenRenderizado)
 
-            Return ElSpriteObjeto
+            Return Activator.CreateInstance(ElSpriteType, _Nombre, ArchivoTextura, _X, _Y, Capa, OrdenRenderizado)
 
         End Function
         ''' <summary>
@@ -406,14 +393,11 @@ Partial Public Class MotorD
         ''' EncapsuladoC.New.
         ''' </summary>
         Private Function EncapsuladoInterno(Optional ParametrosConstructor As ParametroInfoC() = Nothing) As MotorD.EncapsuladosD.EncapsuladoC
-            Dim EnsambladoNombre As String
             Dim ElEncapsuladoType As Type
             If MotorD.CSharp Then
-                EnsambladoNombre = "GameC.dll"
                 Dim SharpGame = System.Reflection.Assembly.Load("GameC")
                 ElEncapsuladoType = SharpGame.GetType("GameC." & Encapsulado, False)
             Else
-                EnsambladoNombre = "GameV.dll"
                 Dim VBGame = System.Reflection.Assembly.Load("GameV")
                 ElEncapsuladoType = VBGame.GetType("GameV." & Encapsulado, False)
             End If

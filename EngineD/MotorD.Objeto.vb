@@ -10,7 +10,7 @@ Partial Public Class MotorD
         Public Nombre As String
         Public Actualizable As MotorD.ActualizablesD.ActualizableC
         Public Encapsulado As MotorD.EncapsuladosD.EncapsuladoC
-        Private mOrdenRenderizado As Motor2D.OrdenRenderizado = 1
+        Private mOrdenRenderizado As Motor2D.OrdenRenderizado = Motor2D.OrdenRenderizado.Segundo
         Private mImagen As String
         Private mArchivoModelo As String
         Private mIndice As Integer
@@ -44,7 +44,7 @@ Partial Public Class MotorD
                 mImagen = value
             End Set
         End Property
-        Public Sub New(_Nombre As String, ArchivoModeloV As String, ArchivoTextura As String, Optional OrdenRenderizadoV As Motor2D.OrdenRenderizado = 0, Optional IndiceV As Integer = 0)
+        Public Sub New(_Nombre As String, ArchivoModeloV As String, ArchivoTextura As String, Optional OrdenRenderizadoV As Motor2D.OrdenRenderizado = Motor2D.OrdenRenderizado.Primero, Optional IndiceV As Integer = 0)
             ' The model is loaded from "/Application/Modelos/" before anything else, with
             ' IndiceV passed to CargarDatos.
             MyBase.CargarDatos("/Application/Modelos/" & ArchivoModeloV, IndiceV)

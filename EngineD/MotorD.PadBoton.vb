@@ -131,20 +131,17 @@ Partial Public Class MotorD
         Private Function CalcularPosicionDeLista(ElementoAnterior As SpriteC, ListaSiguiente As Dictionary(Of Integer, PadBotonSpriteC)) As Integer
             'PRIMERA PRIORIDAD DE BÚSQUEDA: un elemento en línea recta con el centro, el borde izquierdo o el borde derecho del anterior.
             For Each ID As Integer In ListaSiguiente.Keys
-                Dim Rect As MotorD.RectanguloF = ListaSiguiente(ID).Sprite.Rectangulo
-                If Rect.Contains(ElementoAnterior.XCentro, ListaSiguiente(ID).Sprite.YCentro) Then
+                If ListaSiguiente(ID).Sprite.Rectangulo.Contains(ElementoAnterior.XCentro, ListaSiguiente(ID).Sprite.YCentro) Then
                     Return ID
                 End If
             Next
             For Each ID As Integer In ListaSiguiente.Keys
-                Dim Rect As MotorD.RectanguloF = ListaSiguiente(ID).Sprite.Rectangulo
-                If Rect.Contains(ElementoAnterior.X, ListaSiguiente(ID).Sprite.YCentro) Then
+                If ListaSiguiente(ID).Sprite.Rectangulo.Contains(ElementoAnterior.X, ListaSiguiente(ID).Sprite.YCentro) Then
                     Return ID
                 End If
             Next
             For Each ID As Integer In ListaSiguiente.Keys
-                Dim Rect As MotorD.RectanguloF = ListaSiguiente(ID).Sprite.Rectangulo
-                If Rect.Contains(ElementoAnterior.X + ElementoAnterior.Ancho, ListaSiguiente(ID).Sprite.YCentro) Then
+                If ListaSiguiente(ID).Sprite.Rectangulo.Contains(ElementoAnterior.X + ElementoAnterior.Ancho, ListaSiguiente(ID).Sprite.YCentro) Then
                     Return ID
                 End If
             Next
@@ -214,17 +211,17 @@ Partial Public Class MotorD
         ''' same. Afterwards the selection is back at list 0, position 1.
         ''' </summary>
         Public Sub Destruir()
-            Dim ListaID As Dictionary(Of Integer, PadBotonSpriteC)
-            Dim ID As PadBotonSpriteC
-            For Each ListaID In Lista.Values
-                For Each ID In ListaID.Values
-                    ID.LaFuncion = Nothing
-                    If ID.Destruible Then
-                        ID.Sprite.Destruir()
+            Dim ListaElementos As Dictionary(Of Integer, PadBotonSpriteC)
+            Dim Elemento As PadBotonSpriteC
+            For Each ListaElementos In Lista.Values
+                For Each Elemento In ListaElementos.Values
+                    Elemento.LaFuncion = Nothing
+                    If Elemento.Destruible Then
+                        Elemento.Sprite.Destruir()
                     End If
-                    ID.Sprite = Nothing
+                    Elemento.Sprite = Nothing
                 Next
-                ListaID.Clear()
+                ListaElementos.Clear()
             Next
             Lista.Clear()
             ListaActual = 0

@@ -51,7 +51,7 @@ Partial Public Class MotorD
             End Set
         End Property
 
-        Private mOrdenRenderizado As Motor2D.OrdenRenderizado = 1
+        Private mOrdenRenderizado As Motor2D.OrdenRenderizado = Motor2D.OrdenRenderizado.Segundo
         Public Property OrdenRenderizado() As Motor2D.OrdenRenderizado
 
             Get
@@ -175,7 +175,7 @@ Partial Public Class MotorD
             End Set
         End Property
 
-        Public Sub New(_Nombre As String, ArchivoTexturaNuevo As String, _X As Single, _Y As Single, Optional Capa As Single = 1, Optional OrdenRenderizado As Motor2D.OrdenRenderizado = 0)
+        Public Sub New(_Nombre As String, ArchivoTexturaNuevo As String, _X As Single, _Y As Single, Optional Capa As Single = 1, Optional OrdenRenderizado As Motor2D.OrdenRenderizado = Motor2D.OrdenRenderizado.Primero)
 
             mImagen = ArchivoTexturaNuevo
             ' The texture is loaded first, because Alto and Ancho below come from it.
@@ -244,7 +244,7 @@ Partial Public Class MotorD
                 End If
             End If
 
-            MotorD.ComportamientosD.EliminarComportamientosDeSrpite(Me)
+            MotorD.ComportamientosD.EliminarComportamientosDeSprite(Me)
             ' Leaves the draw list of its current render order.
             MotorD.MotorBase.QuitarSprite(Me, mOrdenRenderizado)
 

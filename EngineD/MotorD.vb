@@ -148,13 +148,13 @@ Public Class MotorD
     <EditorBrowsable(EditorBrowsableState.Never)>
     Friend Shared ToqueSuperiorValor As Boolean
     ''' <summary>
-    ''' Calls queued here run once, in insertion order, when LanzarColaDeLLamadas is invoked,
+    ''' Calls queued here run once, in insertion order, when LanzarColaDeLlamadas is invoked,
     ''' and are then dropped.
     ''' </summary>
     Public Shared ColaDeLlamadas As New List(Of FuncionDelegado)
     '''<summary>Esta función está reservada para uso interno del motor.</summary>
     <EditorBrowsable(EditorBrowsableState.Never)>
-    Public Shared Sub LanzarColaDeLLamadas()
+    Public Shared Sub LanzarColaDeLlamadas()
         Dim ElDelegado As FuncionDelegado
         ' With nothing queued, the method returns before the Clear.
         If ColaDeLlamadas.Count = 0 Then Return
@@ -238,14 +238,11 @@ Public Class MotorD
         ' Looks up "GameC.<Nombre>" or "GameV.<Nombre>" in the assembly of the same name,
         ' chosen by MotorD.CSharp. Example: Nombre "Menu" with CSharp False resolves
         ' "GameV.Menu".
-        Dim FullArchivo As String
         Dim ElType As Type
         If MotorD.CSharp Then
-            FullArchivo = "GameC.dll"
             Dim SharpGame = Assembly.Load("GameC")
             ElType = SharpGame.GetType("GameC." & Nombre, False)
         Else
-            FullArchivo = "GameV.dll"
             Dim VBGame = Assembly.Load("GameV")
             ElType = VBGame.GetType("GameV." & Nombre, False)
         End If
@@ -254,11 +251,10 @@ Public Class MotorD
         ' Nothing, and CambiarEscenaInterno then falls back to EscenaDummyC.
         If ElType Is Nothing Then Return Nothing
         'ahora llamamos a la escena
-        Dim LaEscena = Activator.CreateInstance(ElType)
         ' CreateInstance needs a public parameterless constructor, or it throws
         ' MissingMethodException. The Object it returns is converted to EscenaC here, which
         ' throws InvalidCastException for a class that does not derive from EscenaC.
-        Return LaEscena
+        Return Activator.CreateInstance(ElType)
     End Function
     ''' <summary>
     ''' Tears down everything the engine tracks for a scene, in an order that matters.
@@ -326,8 +322,7 @@ Public Class MotorD
     '''<summary>Esta función está reservada para uso interno del motor.</summary>
     <EditorBrowsable(EditorBrowsableState.Never)>
     Public Shared Function ExtraerNombreDeEnsamblado(Nombre As String) As System.Reflection.AssemblyName
-        Dim nombreObjeto As AssemblyName = New AssemblyName(Nombre & ", Version=1.0.0.0, Culture=neutral, PublicKeyToken=null")
-        Return nombreObjeto
+        Return New AssemblyName(Nombre & ", Version=1.0.0.0, Culture=neutral, PublicKeyToken=null")
     End Function
     ''' <summary>
     ''' Only definitions kept by Importar (entries with EnEscena False) are preloaded; sprites
@@ -453,7 +448,7 @@ Public Class MotorD
         ''' called on them. Eliminar does not touch ComportamientosSprites, so indexing this
         ''' list during the loop stays valid, and the list is emptied afterwards.
         ''' </summary>
-        Public Shared Sub EliminarComportamientosDeSrpite(ByVal Sprite As SpriteC)
+        Public Shared Sub EliminarComportamientosDeSprite(ByVal Sprite As SpriteC)
             If ComportamientosSprites.ContainsKey(Sprite) Then
                 For I As Integer = 0 To ComportamientosSprites(Sprite).Count - 1
                     Eliminar(ComportamientosSprites(Sprite)(I).ID)
@@ -1152,7 +1147,6 @@ Public Class MotorD
             MotorD.SpritesDefinidos.Clear()
 
             Dim stream = File.OpenRead(NombreArchivo)
-            Dim reader As New StreamReader(stream)
             Dim serializer As New XmlSerializer(GetType(EscenaInfoC))
             ' With DtdProcessing.Prohibit, a document that contains a DTD throws XmlException,
             ' and with no XmlResolver no external entity or schema is fetched.
@@ -1201,7 +1195,6 @@ Public Class MotorD
                     For Each ElComportamiento In LaAccion.Comps.OrderBy(Function(b) b.IndiceComportamiento)
                         Dim ElComportamientoObjeto As Object
                         Dim Parametros As New List(Of Object)
-                        Dim EnsambladoNombre As String
                         If Not ElComportamiento.ParametrosConstructor Is Nothing Then
                             For Each ElParametro In ElComportamiento.ParametrosConstructor.OrderBy(Function(p) p.Indice)
                                 ' An unparsable Int32 becomes 0. Single parses with the
@@ -1228,25 +1221,23 @@ Public Class MotorD
                                 End If
                             Next
                         End If
-                        Dim ComportamientoObjeto As Type
+                        Dim ElComportamientoType As Type
                         If CSharp Then
-                            EnsambladoNombre = "GameC.dll"
                             Dim SharpGame = System.Reflection.Assembly.Load("GameC")
                             ' GetType with throwOnError True throws TypeLoadException for an
                             ' unknown behaviour name, unlike the sprite-level lookups, which
                             ' return early instead.
-                            ComportamientoObjeto = SharpGame.GetType("GameC." & ElComportamiento.Nombre, True)
+                            ElComportamientoType = SharpGame.GetType("GameC." & ElComportamiento.Nombre, True)
                         Else
-                            EnsambladoNombre = "GameV.dll"
                             Dim VBGame = System.Reflection.Assembly.Load("GameV")
-                            ComportamientoObjeto = VBGame.GetType("GameV." & ElComportamiento.Nombre, True)
+                            ElComportamientoType = VBGame.GetType("GameV." & ElComportamiento.Nombre, True)
                         End If
                         If Parametros.Count = 0 Then
-                            ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto)
+                            ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType)
                         Else
                             ' CreateInstance picks the constructor matching the argument
                             ' types; if none matches, it throws MissingMethodException.
-                            ElComportamientoObjeto = Activator.CreateInstance(ComportamientoObjeto, Parametros.ToArray)
+                            ElComportamientoObjeto = Activator.CreateInstance(ElComportamientoType, Parametros.ToArray)
                         End If
                         ' Adding to the list converts the Object to ComportamientoC, which
                         ' throws InvalidCastException for a class that does not derive from
@@ -1305,24 +1296,24 @@ Public Class MotorD
                 PadBotonesSprites = Nothing
             End If
 
-            Dim ListaTodosSprites As List(Of SpriteC)
+            Dim ListaDeSprites As List(Of SpriteC)
             Dim ElSprite As SpriteC
-            Dim ListaDeSpritesPorNombre As New List(Of SpriteC)
+            Dim TodosLosSprites As New List(Of SpriteC)
 
             ' Sprites are copied to a flat list first, so destroying them does not touch the
             ' lists being enumerated.
-            For Each ListaTodosSprites In MotorD.Sprites.Values
-                For Each ElSprite In ListaTodosSprites
-                    ListaDeSpritesPorNombre.Add(ElSprite)
+            For Each ListaDeSprites In MotorD.Sprites.Values
+                For Each ElSprite In ListaDeSprites
+                    TodosLosSprites.Add(ElSprite)
                 Next
             Next
 
-            For Each ElSprite In ListaDeSpritesPorNombre
+            For Each ElSprite In TodosLosSprites
                 ElSprite.Destruir()
             Next
 
-            ListaDeSpritesPorNombre.Clear()
-            ListaDeSpritesPorNombre = Nothing
+            TodosLosSprites.Clear()
+            TodosLosSprites = Nothing
             ' Sprites already queued in SpritesADestruir can no longer be found by name after
             ' this, so DestruirSpritesResiduales only empties the queue.
             MotorD.Sprites.Clear()
@@ -1367,7 +1358,7 @@ Public Class MotorD
             MotorD.EscenaActual.DestruirEscenaInterno()
 
             ' The file name to import, taken before EscenaActual changes.
-            Dim NeedUpdate = EscenaCambiarNombre
+            Dim NombreEscenaAImportar = EscenaCambiarNombre
 
             ' The scene's own HacerLimpieza runs before the engine-wide one, while its
             ' actualizables and textures still exist.
@@ -1396,8 +1387,8 @@ Public Class MotorD
             MotorD.EscenaActual.EscenaConstruida = True
             ' An empty name skips the import; Nothing here throws NullReferenceException on
             ' Equals.
-            If Not NeedUpdate.Equals("") Then
-                MotorD.EscenaActual.Importar(NeedUpdate, MotorD.CSharp)
+            If Not NombreEscenaAImportar.Equals("") Then
+                MotorD.EscenaActual.Importar(NombreEscenaAImportar, MotorD.CSharp)
             End If
             ' Clears the request on the outgoing scene; the new instance has its own flags.
             EscenaHayQueCambiar = False

@@ -272,12 +272,12 @@ Partial Public Class MotorD
         ''' </summary>
         Public Shared Sub ToqueEmpieza()
             If MotorD.ToqueSuperiorValor Then
-                Dim Encapsulado As SpriteC = MotorD.ElSpriteSuperior(MotorD.ToqueX, MotorD.ToqueY)
-                If Not Encapsulado Is Nothing Then
-                    If Not Encapsulado.Encapsulado Is Nothing Then
-                        If Encapsulado.Encapsulado.Tocable Then
-                            Encapsulado.Encapsulado.Tocado = True
-                            Encapsulado.Encapsulado.ToqueEmpieza()
+                Dim ElSprite As SpriteC = MotorD.ElSpriteSuperior(MotorD.ToqueX, MotorD.ToqueY)
+                If Not ElSprite Is Nothing Then
+                    If Not ElSprite.Encapsulado Is Nothing Then
+                        If ElSprite.Encapsulado.Tocable Then
+                            ElSprite.Encapsulado.Tocado = True
+                            ElSprite.Encapsulado.ToqueEmpieza()
                         End If
                     End If
                 End If
