@@ -136,7 +136,7 @@ namespace Engine
 		//Si estamos en WIN el método NuevoFotograma es el que recibe la información del tiempo transcurrido, eso hay que transmitirselo al motor 
 		public static  void NuevoFotograma(object Sender,FrameEventArgs e)
 		{
-			MotorD.Tiempo=(float)e.SegundosTranscurridos;		
+			MotorD.Tiempo=e.SegundosTranscurridos;		
 			
 			
 			//Esta linea evita que se actualice los estados de las colisiones etc,,,,, el tiempo suficiente para que de tiempo hacer lo que tuviera que hacer en el anterio método IniciarEscena

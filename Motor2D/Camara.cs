@@ -123,22 +123,22 @@ namespace Motor2D
 		protected void CalcularSafeArea(float Ancho, float Alto, float AnchoJ, float AltoJ, out float AnchoViewport, out float AltoViewport)
 		{
 
-			float relacionAspectoR = AnchoJ / Ancho;
-			float relacionAspectoG = AltoJ / Alto;
+			float relacionAspectoX = AnchoJ / Ancho;
+			float relacionAspectoY = AltoJ / Alto;
 
-			if (relacionAspectoR > relacionAspectoG)
+			if (relacionAspectoX > relacionAspectoY)
 			{
 				AnchoViewport = AnchoJ;
-				AltoViewport = Alto * relacionAspectoR;
+				AltoViewport = Alto * relacionAspectoX;
 			}
 			else
 			{
-				AnchoViewport = Ancho * relacionAspectoG;
+				AnchoViewport = Ancho * relacionAspectoY;
 				AltoViewport = AltoJ;
 			}
 
-			despX = (float)((AnchoViewport - AnchoJ) / 2.0f);
-			despY = (float)((AltoViewport - AltoJ) / 2.0f);
+			despX = (AnchoViewport - AnchoJ) / 2.0f;
+			despY = (AltoViewport - AltoJ) / 2.0f;
 			//Calculamos si el ancho y alto de nuestra resolución de juego es mayor en proporción a la del dispositivo
 			//Si lo es en X, calculamos en Y la altura que debería tener el viewport acorde con el Alto de la pantalla y el de la resolución nativa
 			//Y calculamos la distancia que hay que ajustar, en Y, desde el rectángulo original hasta el viewport

@@ -159,10 +159,10 @@ namespace Motor2D
 			}
 			set 
 			{
-				float Max, Min, Delta;
-				GetHSV(out Max, out Min, out Delta);
+				float H, S, V;
+				GetHSV(out H, out S, out V);
 				
-				AsignarHSV(value, Min, Delta);
+				AsignarHSV(value, S, V);
 			}
 		}
 		
@@ -184,10 +184,10 @@ namespace Motor2D
 			}
 			set 
 			{
-				float Max, Min, Delta;
-				GetHSV(out Max, out Min, out Delta);
+				float H, S, V;
+				GetHSV(out H, out S, out V);
 				
-				AsignarHSV(Max, value, Delta);
+				AsignarHSV(H, value, V);
 			}
 		}
 		
@@ -204,10 +204,10 @@ namespace Motor2D
 			}
 			set 
 			{
-				float Max, Min, Delta;
-				GetHSV(out Max, out Min, out Delta);
+				float H, S, V;
+				GetHSV(out H, out S, out V);
 				
-				AsignarHSV(Max, Min, value);
+				AsignarHSV(H, S, value);
 			}
 		}
 		

@@ -11,10 +11,10 @@ namespace Motor2D
 		public static void PrecargarFuente(string ArchivoFuente)
 		{
 			if (!fuentes.ContainsKey (ArchivoFuente)) {
-				XmlSerializer dcs = new XmlSerializer (typeof(List<InformacionLetra>));
+				XmlSerializer serializador = new XmlSerializer (typeof(List<InformacionLetra>));
 				using FileStream fs = File.OpenRead (ArchivoFuente);
 
-				var listaLetras = (List<InformacionLetra>)dcs.Deserialize (fs);
+				var listaLetras = (List<InformacionLetra>)serializador.Deserialize (fs);
 
 				Dictionary<char,LetraFuente> dict = new Dictionary<char, LetraFuente> ();
 

@@ -137,24 +137,23 @@ namespace Motor2D
 		
 		private void ProcesarMapaImagen(Object State)
 		{
-			var data = (ImageAsyncData)State;
+			var estado = (ImageAsyncData)State;
 			
-			GenerarData(data.Archivo);
+			GenerarData(estado.Archivo);
 			
 			Invoker.BeginInvoke (() => {
 				
 				GenerarTextura ();
-				if(data.CallBack != null)
-				data.CallBack (this, System.EventArgs.Empty);
+				if(estado.CallBack != null)
+				estado.CallBack (this, System.EventArgs.Empty);
 			});
 		}
 		
 		public void CalcularMapaAsync(EventHandler<EventArgs> FinalizationCallBack, List<Luz> Luces) 
         {
-            Luz[] temp = Luces.ToArray();
             LightAsyncData state = new LightAsyncData
             {
-                Luces = temp,
+                Luces = Luces.ToArray(),
                 CallBack = FinalizationCallBack
             };
 			
@@ -163,15 +162,15 @@ namespace Motor2D
 		
 		private void ProcesoMapaAsync(Object State)
 		{
-			var data = (LightAsyncData)State;
+			var estado = (LightAsyncData)State;
 			
-			GenerarData(data.Luces);
+			GenerarData(estado.Luces);
 			
 			Invoker.BeginInvoke (() => {
 				
 				GenerarTextura ();
-				if(data.CallBack != null)
-				data.CallBack (this, System.EventArgs.Empty);
+				if(estado.CallBack != null)
+				estado.CallBack (this, System.EventArgs.Empty);
 			});
 		}
 		
@@ -185,18 +184,18 @@ namespace Motor2D
 						float tempX = x / escalaX;
 						float tempY = y / escalaY;
 						
-						foreach(Luz luztemp in luces)
+						foreach(Luz luz in luces)
 						{
-							float distanciaX = luztemp.Posicion.X - posicionMapa.X - tempX;
-							float distanciaY = luztemp.Posicion.Y - posicionMapa.Y - tempY;
+							float distanciaX = luz.Posicion.X - posicionMapa.X - tempX;
+							float distanciaY = luz.Posicion.Y - posicionMapa.Y - tempY;
 							float distanciaZ = ZSim;
 					
 							float distancia = (distanciaX * distanciaX) + (distanciaY * distanciaY) + (distanciaZ * distanciaZ); //Se calcula el cuadrado de las distancias
-							float atenuacion = luztemp.FactorDistancia / distancia; //Factor de distancia basado en la fuerza de la luz
+							float atenuacion = luz.FactorDistancia / distancia; //Factor de distancia basado en la fuerza de la luz
 					
-							data[(x + (y * ancho)) * 4] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4] + (byte)(luztemp.Color.Rf * atenuacion * Potencia / 40f));
-							data[(x + (y * ancho)) * 4 + 1] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4 + 1] + (byte)(luztemp.Color.Gf * atenuacion * Potencia / 40f));
-							data[(x + (y * ancho)) * 4 + 2] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4 + 2] + (byte)(luztemp.Color.Bf * atenuacion * Potencia / 40f));
+							data[(x + (y * ancho)) * 4] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4] + (byte)(luz.Color.Rf * atenuacion * Potencia / 40f));
+							data[(x + (y * ancho)) * 4 + 1] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4 + 1] + (byte)(luz.Color.Gf * atenuacion * Potencia / 40f));
+							data[(x + (y * ancho)) * 4 + 2] = (byte)Math.Min(255, data[(x + (y * ancho)) * 4 + 2] + (byte)(luz.Color.Bf * atenuacion * Potencia / 40f));
 						}
 					}
 		}
@@ -207,9 +206,8 @@ namespace Motor2D
             image_to_load.Decode ();
 			ancho = image_to_load.Size.Width;
 			alto = image_to_load.Size.Height;
-			var ImagenTemp = image_to_load.ToBuffer ();
+			data = image_to_load.ToBuffer ();
             
-			data = ImagenTemp;
 			image_to_load.Dispose();
 		}
 		

@@ -58,7 +58,7 @@ namespace Motor2D
 				SpriteADibujar.DesplazamientoRotacionY = -SpriteADibujar.Y;
 				SpriteADibujar.Rotacion = SpriteADibujar.spriteBase.Rotacion;
 				SpriteADibujar.CalcularMatriz ();
-				var puntoPor = new Vector3 () { X = SpriteADibujar.X + SpriteADibujar.spriteBase.X + SpriteADibujar.spriteBase.Ancho / 2, Y = SpriteADibujar.Y + SpriteADibujar.spriteBase.Y + SpriteADibujar.spriteBase.Alto / 2, Z = 0 };
+				var centro = new Vector3 () { X = SpriteADibujar.X + SpriteADibujar.spriteBase.X + SpriteADibujar.spriteBase.Ancho / 2, Y = SpriteADibujar.Y + SpriteADibujar.spriteBase.Y + SpriteADibujar.spriteBase.Alto / 2, Z = 0 };
 				var p0 = new Vector3 () { X = -SpriteADibujar.Ancho / 2, Y = -SpriteADibujar.Alto / 2, Z = SpriteADibujar.Z };
 				var p1 = new Vector3 () { X = SpriteADibujar.Ancho / 2, Y = -SpriteADibujar.Alto / 2, Z = SpriteADibujar.Z };
 				var p2 = new Vector3 () { X = SpriteADibujar.Ancho / 2, Y = SpriteADibujar.Alto / 2, Z = SpriteADibujar.Z };
@@ -75,10 +75,10 @@ namespace Motor2D
 				SpriteADibujar.matrizCentroRotacion.TransformPoint (ref p1, out p1);
 				SpriteADibujar.matrizCentroRotacion.TransformPoint (ref p2, out p2);
 				SpriteADibujar.matrizCentroRotacion.TransformPoint (ref p3, out p3);
-				p0 += puntoPor;
-				p1 += puntoPor;
-				p2 += puntoPor;
-				p3 += puntoPor;
+				p0 += centro;
+				p1 += centro;
+				p2 += centro;
+				p3 += centro;
 				vertices [spriteActual * 4] = p0;
 				vertices [spriteActual * 4 + 1] = p1;
 				vertices [spriteActual * 4 + 2] = p2;

@@ -122,40 +122,40 @@ namespace Motor2D
 		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias, float ZSimulado,
 		                                       ModoRepeticion ModoDeRepeticion)
 		{
-			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, ZSimulado,ModoDeRepeticion);
-			latemp.CalcularMapa(luces2Destaticas);
-			mapasDeLuces.Add(latemp);
-			return latemp;
+			var mapa = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, ZSimulado,ModoDeRepeticion);
+			mapa.CalcularMapa(luces2Destaticas);
+			mapasDeLuces.Add(mapa);
+			return mapa;
 		}
 		
 		public MapaLuz GenerarMapaDeLucesAsincrono(int ResolucionXMapa, int ResolucionYMapa, int AnchoMapa, int AltoMapa,
 		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias, float ZSimulado,
 		                                       ModoRepeticion ModoDeRepeticion, EventHandler<EventArgs> CallBackFinalizado)
 		{
-			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, ZSimulado,ModoDeRepeticion);
-			latemp.CalcularMapaAsync(CallBackFinalizado, luces2Destaticas);
-			mapasDeLuces.Add(latemp);
-			return latemp;
+			var mapa = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, ZSimulado,ModoDeRepeticion);
+			mapa.CalcularMapaAsync(CallBackFinalizado, luces2Destaticas);
+			mapasDeLuces.Add(mapa);
+			return mapa;
 		}
 		
 		public MapaLuz CargarMapaDeLuces(int ResolucionXMapa, int ResolucionYMapa, int AnchoMapa, int AltoMapa,
 		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias,
 		                                       string Archivo, ModoRepeticion ModoDeRepeticion)
 		{
-			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, 0,ModoDeRepeticion);
-			latemp.CargarMapa(Archivo);
-			mapasDeLuces.Add(latemp);
-			return latemp;
+			var mapa = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, 0,ModoDeRepeticion);
+			mapa.CargarMapa(Archivo);
+			mapasDeLuces.Add(mapa);
+			return mapa;
 		}
 		
 		public MapaLuz CargarMapaDeLucesAsincrono(int ResolucionXMapa, int ResolucionYMapa, int AnchoMapa, int AltoMapa,
 		                                       int PosicionXMapa, int PosicionYMapa, float Potencia, float Bias,
 		                                       string Archivo, ModoRepeticion ModoDeRepeticion, EventHandler<EventArgs> CallBackFinalizado)
 		{
-			var latemp = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, 0,ModoDeRepeticion);
-			latemp.CargarMapaAsync(CallBackFinalizado, Archivo);
-			mapasDeLuces.Add(latemp);
-			return latemp;
+			var mapa = new MapaLuz(ResolucionXMapa,ResolucionYMapa,AnchoMapa,AltoMapa,PosicionXMapa,PosicionYMapa,Potencia,Bias, 0,ModoDeRepeticion);
+			mapa.CargarMapaAsync(CallBackFinalizado, Archivo);
+			mapasDeLuces.Add(mapa);
+			return mapa;
 		}
 		
 		public void SeleccionarMapaDeLuces(MapaLuz ElMapa)
@@ -173,9 +173,9 @@ namespace Motor2D
 
 		public void LimpiarMapasDeLuces()
 		{
-			foreach(MapaLuz mapatemp in mapasDeLuces)
+			foreach(MapaLuz mapa in mapasDeLuces)
 			{
-				mapatemp.Dispose();
+				mapa.Dispose();
 			}
 			mapasDeLuces.Clear();
 			
@@ -227,9 +227,9 @@ namespace Motor2D
         }
 		
 		private bool Loading = true;
-		private int Loading2;
+		private int FotogramasLoading;
 		private Sprite spr;
-		private int LimpiarAudio=0;
+		private int FotogramasLimpiarAudio=0;
 		
 		/// Este metodo inicia el loop de dibujado y eventos del motor, debe llamarse al final del Main de la consola.
 		/// 
@@ -245,20 +245,19 @@ namespace Motor2D
 			Stopwatch.Start();
 			
 			var eventoFrame = new FrameEventArgs {};
-			var eventoTouch = new TouchEventArgs {};
 			
 			while(true)
 			{
-				LimpiarAudio++;
-				if(LimpiarAudio > 60)
+				FotogramasLimpiarAudio++;
+				if(FotogramasLimpiarAudio > 60)
 				{
 					MotorAudio.MotorAudio.TimerLimpieza();
-					LimpiarAudio = 0;
+					FotogramasLimpiarAudio = 0;
 				}
 					//Mostrar Sprite de Loading
 					if(Loading)
 					{
-						Loading2++;
+						FotogramasLoading++;
 						if(spr == null)
 						{
 							spr = new Sprite("/Application/Texturas/loadingvita.png");
@@ -268,7 +267,7 @@ namespace Motor2D
 							PonerSprite(spr, OrdenRenderizado.Primero);
 							
 						}
-						if(Loading2 == 5)
+						if(FotogramasLoading == 5)
 						{
 							
 							
@@ -282,7 +281,7 @@ namespace Motor2D
 					
 					//Ejecuta las tareas encoladas desde otros hilos
 					Invoker.ExecuteTasks();
-                		eventoFrame.SegundosTranscurridos = (float)Stopwatch.ElapsedMilliseconds / 1000f;
+                		eventoFrame.SegundosTranscurridos = Stopwatch.ElapsedMilliseconds / 1000f;
                 		
 						Stopwatch.Reset();
 						Stopwatch.Start();
@@ -306,7 +305,7 @@ namespace Motor2D
 						if(OrdenarDibujado == OrdenDibujado.AgrupadoPorTexturas)
 						{
 							var sprites = from sprite in spritesPrimero
-								group sprite by new {texure = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
+								group sprite by new {textura = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
 								select grupo;
 
 							foreach (var grupo in sprites.OrderByDescending(t=>t.FirstOrDefault().Z))
@@ -332,10 +331,10 @@ namespace Motor2D
 						maskBatch.FinalizarDibujado(this);
 		
 						//Se renderizan los objetos 3D
-                		foreach(Objeto laostemp in objetosPrimero)
+                		foreach(Objeto objeto in objetosPrimero)
                 		{
-							laostemp.ActualizarMundo();
-							laostemp.Dibujar(this);
+							objeto.ActualizarMundo();
+							objeto.Dibujar(this);
 						}
                 		#endregion
                 		
@@ -345,7 +344,7 @@ namespace Motor2D
 							if(OrdenarDibujado == OrdenDibujado.AgrupadoPorTexturas)
 							{
 								var sprites = from sprite in spritesSegundo
-								group sprite by new {texure = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
+								group sprite by new {textura = sprite.textura.archivoTextura, isLit = sprite.Iluminado} into grupo
 								select grupo;
 
 								foreach (var grupo in sprites.OrderByDescending(t=>t.FirstOrDefault().Z))
@@ -371,10 +370,10 @@ namespace Motor2D
 						maskBatch.FinalizarDibujado(this);
 						if(objetosSegundo.Count > 0)
 						{
-							foreach(Objeto laostemp in objetosSegundo)
+							foreach(Objeto objeto in objetosSegundo)
 	                		{
-								laostemp.ActualizarMundo();
-								laostemp.Dibujar(this);
+								objeto.ActualizarMundo();
+								objeto.Dibujar(this);
 							}
 						}
                 		#endregion

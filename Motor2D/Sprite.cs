@@ -134,31 +134,31 @@ namespace Motor2D
 		
 		public float XCentro {
 			get {
-				return X + (((float)Ancho) / 2.0f);
+				return X + (Ancho / 2.0f);
 			}
 			set {
-				X = value - (((float)Ancho) / 2.0f);
+				X = value - (Ancho / 2.0f);
 			}
 		}
 		
 		public float YCentro {
 			get {
-				return Y + (((float)Alto) / 2.0f);
+				return Y + (Alto / 2.0f);
 			}
 			set {
-				Y = value - (((float)Alto) / 2.0f);
+				Y = value - (Alto / 2.0f);
 			}
 		}
 
 		public float XCentroTexto {
 			get {
-				return X + (((float)AnchoTexto) / 2.0f);
+				return X + (AnchoTexto / 2.0f);
 			}
 		}
 
 		public float YCentroTexto {
 			get {
-				return Y + (((float)AltoTexto) / 2.0f);
+				return Y + (AltoTexto / 2.0f);
 			}
 		}
 
