@@ -1,5 +1,3 @@
-Imports MotorD.EncapsuladosD
-
 ''' <summary>
 ''' A list of sprites whose write-only properties push one value to every sprite at once. Each
 ''' setter walks the list, so reading one back means reading a single sprite.

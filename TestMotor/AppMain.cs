@@ -18,7 +18,7 @@ namespace TestMotor
 			// Aquí se inicializa el contexto grafico y luego se llama al motor.
 			Initialize ();
 			
-			// Motorr
+			// Motor
 			motor = new Motor(graphics, false); 
 			Eventos.Inicializar(motor.Camara.ViewportWidth,motor.Camara.ViewportHeight);
 			motor.NuevoFotograma += HandleMotorNuevoFotograma;

@@ -4,7 +4,7 @@ using Xunit;
 
 namespace Pruebas
 {
-	/// The game rules the jobs rest on: Funciones.Operacion, the score and the record.
+	/// The game rules that play rests on: Funciones.Operacion, the score and the record.
 	public class ReglasTests
 	{
 		[Fact]

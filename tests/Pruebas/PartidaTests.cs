@@ -6,8 +6,8 @@ using Xunit;
 
 namespace Pruebas
 {
-	/// The game's jobs G2–G8, each played frame by frame with touches, as AppMain runs them.
-	public class TrabajosTests
+	/// What the game offers, each played frame by frame with touches, as AppMain runs them.
+	public class PartidaTests
 	{
 		/// The music the speaker is playing, or null when it is stopped.
 		static object MusicaActual()
@@ -21,7 +21,7 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void G2_ElMenuLlevaAlNivelElegido()
+		public void ElMenuLlevaAlNivelElegido()
 		{
 			var salida = Juego.Escuchar();
 			Juego.Arrancar();
@@ -40,7 +40,7 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void G3_ElTutorialPasaPaginasCambiaLaMusicaYVuelveAlMenu()
+		public void ElTutorialPasaPaginasCambiaLaMusicaYVuelveAlMenu()
 		{
 			Juego.Arrancar();
 			Juego.Escena("Escena_0");
@@ -82,7 +82,7 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void G4_ElPanelEligeTiempoYMusicaYEmpiezaLaRonda()
+		public void ElPanelEligeTiempoYMusicaYEmpiezaLaRonda()
 		{
 			Juego.Arrancar();
 			Juego.Escena("Escena_2");
@@ -113,7 +113,7 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void G5_UnAciertoConOperadorYAnimalPuntuaYDaTiempo()
+		public void UnAciertoConOperadorYAnimalPuntuaYDaTiempo()
 		{
 			Juego.Ronda(3);
 			Variables.num_1 = 2;
@@ -139,7 +139,7 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void G6_AlAcabarElTiempoSaleElPanelYSeGuardaElRecord()
+		public void AlAcabarElTiempoSaleElPanelYSeGuardaElRecord()
 		{
 			File.Delete("/Documents/Datos");
 			Juego.Arrancar();
@@ -167,7 +167,7 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void G7_LaPausaSeReanudaYSaleAlMenu()
+		public void LaPausaSeReanudaYSaleAlMenu()
 		{
 			Juego.Ronda(1);
 			Juego.Tocar("pausa");
@@ -188,7 +188,7 @@ namespace Pruebas
 		}
 
 		[Fact]
-		public void G8_UnRecordGuardadoSeLeeEnLaSiguienteEjecucion()
+		public void UnRecordGuardadoSeLeeEnLaSiguienteEjecucion()
 		{
 			Vault.Datos = new Vault.DatosC();
 			Vault.Datos_FuncionesC.Inicializar();
